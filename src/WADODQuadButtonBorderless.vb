@@ -1,0 +1,141 @@
+Option Strict On
+
+''' <summary>
+''' Like WADODQuadButton2 without the black frame. The bevel sits on the outermost pixels, and
+''' the focus rectangle and text move out by one.
+''' </summary>
+Public Class WADODQuadButtonBorderless
+
+    Private mTextKickY As Integer = 0
+    Private mTextKickX As Integer = 0
+
+    Private mColor1 As Color = System.Drawing.SystemColors.ControlLightLight
+    Private mColor2 As Color = System.Drawing.SystemColors.ControlDarkDark
+    Private mColor3 As Color = System.Drawing.Color.Silver
+
+    Private mHasFocus As Boolean
+    Private mMouseOver As Boolean
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' Offsets added to the text origin (1, -1). TextKickX 2 and TextKickY 3 put the text at
+    ''' (3, 2). Setting does not repaint.
+    ''' </summary>
+    Public Property TextKickY() As Integer
+        Get
+            TextKickY = mTextKickY
+        End Get
+        Set(ByVal Value As Integer)
+            mTextKickY = Value
+        End Set
+    End Property
+
+    Public Property TextKickX() As Integer
+        Get
+            TextKickX = mTextKickX
+        End Get
+        Set(ByVal Value As Integer)
+            mTextKickX = Value
+        End Set
+    End Property
+
+    Public Property Color1() As Color
+        Get
+            Color1 = mColor1
+        End Get
+        Set(ByVal Value As Color)
+            mColor1 = Value
+        End Set
+    End Property
+
+    Public Property Color2() As Color
+        Get
+            Color2 = mColor2
+        End Get
+        Set(ByVal Value As Color)
+            mColor2 = Value
+        End Set
+    End Property
+
+    Public Property Color3() As Color
+        Get
+            Color3 = mColor3
+        End Get
+        Set(ByVal Value As Color)
+            mColor3 = Value
+        End Set
+    End Property
+
+
+    ' Not used right now, since OnEnter and OnLeave seems to cause problems with "Next Control"
+    ' on the Mouse Side
+    Public Property HasFocus() As Boolean
+        Get
+            HasFocus = mHasFocus
+        End Get
+        Set(ByVal Value As Boolean)
+            mHasFocus = Value
+        End Set
+    End Property
+
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        MyBase.OnPaint(e)
+
+        ' Color.Equals also compares the name, so the hover fill needs BackColor to be
+        ' SystemColors.Control itself.
+        If Me.BackColor.Equals(SystemColors.Control) And mMouseOver Then
+            ' A width of Width - 1 leaves the last column and row unfilled; the shadow lines
+            ' drawn next cover them.
+            e.Graphics.FillRectangle(System.Drawing.Brushes.Silver, 0, 0, Me.Width - 1, Me.Height - 1)
+        Else
+            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), 0, 0, Me.Width - 1, Me.Height - 1)
+        End If
+
+        Dim p As New Pen(Me.mColor1)
+        e.Graphics.DrawLine(p, 0, 0, Me.Width - 1, 0)
+        e.Graphics.DrawLine(p, 0, 0, 0, Me.Height - 1)
+
+        p = New Pen(Me.mColor2)
+        ' The shadow takes the last row and column, so the fill never shows there.
+        e.Graphics.DrawLine(p, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
+        e.Graphics.DrawLine(p, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
+
+        ' HasFocus lets a caller show the focus rectangle without real focus.
+        If Me.mHasFocus Or Me.Focused Then
+            p = New Pen(Color.Black, 1.0F)
+            p.DashStyle = Drawing.Drawing2D.DashStyle.Dot
+            ' For Width 20 the dots span x 1 to 18, just inside the shadow column at 19.
+            e.Graphics.DrawRectangle(p, 1, 1, Me.Width - 3, Me.Height - 3)
+        Else
+            p = New Pen(SystemColors.InactiveBorder)
+        End If
+
+        If Me.Text Is Nothing = False Then
+            Dim b As New SolidBrush(Me.ForeColor)
+            ' Text ignores TextAlign and is not wrapped.
+            e.Graphics.DrawString(Me.Text, Me.Font, b, 1 + mTextKickX, -1 + mTextKickY)
+            b.Dispose()
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The flag is only read while painting; nothing here asks for a repaint.
+    ''' </summary>
+    Protected Overrides Sub OnMouseEnter(ByVal eventargs As System.EventArgs)
+        MyBase.OnMouseEnter(eventargs)
+        mMouseOver = True
+    End Sub
+
+    Protected Overrides Sub OnMouseLeave(ByVal eventargs As System.EventArgs)
+        MyBase.OnMouseLeave(eventargs)
+        mMouseOver = False
+    End Sub
+
+End Class
