@@ -69,7 +69,7 @@ Partial Class CtlCollectionLine
 
 #Region " event UCSizechanged "
     'simple event forwarding
-    Friend ReadOnly Property UC() As Control
+    Friend ReadOnly Property UC() As Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get

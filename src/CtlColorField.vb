@@ -8,7 +8,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 
 Partial Public Class CtlColorField
-    Implements com.sap.bi.et.wad.WADServices.IWADParameterUC
+    Implements IWADParameterUC
 
     ''' <summary>
     ''' Starts True so the constructor's SetNode loads the control without writing to the parameter
@@ -43,41 +43,41 @@ Partial Public Class CtlColorField
         mInitializing = False
     End Sub
 
-    Friend Event PostUpdate As WADServices.IWADParameterUC.PostUpdateEventHandler
-    Friend Event PriorUpdate As WADServices.IWADParameterUC.PriorUpdateEventHandler
-    Friend Event DisplayParameterExplanation As WADServices.IWADParameterUC.DisplayParameterExplanationEventHandler
-    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As WADServices.IParameterExplanationEventArgs)
+    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
+    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
+    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As IParameterExplanationEventArgs)
         RaiseEvent DisplayParameterExplanation(Me, args)
     End Sub
 
-    Private Sub EchoPriorUpdate(ByVal e As Object, ByVal args As WADServices.IPUCUpdateChangeEventArgs)
+    Private Sub EchoPriorUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs)
         RaiseEvent PriorUpdate(Me, args)
     End Sub
 
-    Private Sub EchoPostUpdate(ByVal e As Object, ByVal args As WADServices.IPUCUpdateChangeEventArgs)
+    Private Sub EchoPostUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs)
         RaiseEvent PostUpdate(Me, args)
     End Sub
 
     Private Sub EchoPriorUpdate2(ByVal e As Object, ByVal eTag As Object)
-        RaiseEvent PriorUpdate(Me, New WADServices.IPUCUpdateChangeEventArgs(Me, CType(e, System.Windows.Forms.Control), CType(eTag, WADServices.WADcParameterInstance)))
+        RaiseEvent PriorUpdate(Me, New IPUCUpdateChangeEventArgs(Me, CType(e, System.Windows.Forms.Control), CType(eTag, WADServices.WADcParameterInstance)))
     End Sub
 
     Private Sub EchoPostUpdate2(ByVal e As Object, ByVal eTag As Object)
-        RaiseEvent PostUpdate(Me, New WADServices.IPUCUpdateChangeEventArgs(Me, CType(e, System.Windows.Forms.Control), CType(eTag, WADServices.WADcParameterInstance)))
+        RaiseEvent PostUpdate(Me, New IPUCUpdateChangeEventArgs(Me, CType(e, System.Windows.Forms.Control), CType(eTag, WADServices.WADcParameterInstance)))
     End Sub
 
-    Friend ReadOnly Property UC() As System.Windows.Forms.Control
+    Friend ReadOnly Property UC() As System.Windows.Forms.Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get
     End Property
 
-    Friend Event UCSizeChanged As WADServices.IWADParameterUC.UCSizeChangedEventHandler
+    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
 
     ''' <summary>
     ''' The height is always 16. Any other value throws, so layout code may only change Width.
     ''' </summary>
-    Public Overloads Property Height() As Integer Implements WADServices.IWADParameterUC.Height
+    Public Overloads Property Height() As Integer Implements IWADParameterUC.Height
         Get
             Return 16
         End Get
@@ -88,7 +88,7 @@ Partial Public Class CtlColorField
         End Set
     End Property
 
-    Public Overloads Property Width() As Integer Implements WADServices.IWADParameterUC.Width
+    Public Overloads Property Width() As Integer Implements IWADParameterUC.Width
         Get
             Return MyBase.Width
         End Get
@@ -97,19 +97,19 @@ Partial Public Class CtlColorField
         End Set
     End Property
 
-    Public ReadOnly Property CanXShrink() As Boolean Implements WADServices.IWADParameterUC.CanXShrink
+    Public ReadOnly Property CanXShrink() As Boolean Implements IWADParameterUC.CanXShrink
         Get
             Return True
         End Get
     End Property
 
-    Public ReadOnly Property CanYShrink() As Boolean Implements WADServices.IWADParameterUC.CanYShrink
+    Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
         Get
             Return True
         End Get
     End Property
 
-    Public Sub ForceReSize(ByVal iWidth As Integer, ByVal iheight As Integer) Implements WADServices.IWADParameterUC.ForceReSize
+    Public Sub ForceReSize(ByVal iWidth As Integer, ByVal iheight As Integer) Implements IWADParameterUC.ForceReSize
     End Sub
 
     Dim mPSParameter As WADcParameterInstance
@@ -186,11 +186,11 @@ Partial Public Class CtlColorField
         If mInitializing = False Then
             ' The events wrap the write: listeners get PriorUpdate before setValue and PostUpdate
             ' after it.
-            RaiseEvent PriorUpdate(Me, New WADServices.IPUCUpdateChangeEventArgs(Me, Me, mPSParameter))
+            RaiseEvent PriorUpdate(Me, New IPUCUpdateChangeEventArgs(Me, Me, mPSParameter))
 
             ' The second argument tells setValue whether the color is empty.
             mPSParameter.setValue(oColor.ToColorValueString(), oColor.GetColor.Equals(Drawing.Color.Empty))
-            RaiseEvent PostUpdate(Me, New WADServices.IPUCUpdateChangeEventArgs(Me, Me, mPSParameter))
+            RaiseEvent PostUpdate(Me, New IPUCUpdateChangeEventArgs(Me, Me, mPSParameter))
         End If
 
         ' An empty color shows the previous value with the default suffix instead of a blank
@@ -259,12 +259,12 @@ Partial Public Class CtlColorField
     Friend Sub RefreshControl()
         Dim e As Control
         For Each e In Controls
-            If TypeOf e Is WADServices.IWADParameterUC Then
-                CType(e, WADServices.IWADParameterUC).RefreshControl()
+            If TypeOf e Is IWADParameterUC Then
+                CType(e, IWADParameterUC).RefreshControl()
             End If
         Next
     End Sub
-    Private Sub IWADParameterUC_RefreshControl() Implements WADServices.IWADParameterUC.RefreshControl
+    Private Sub IWADParameterUC_RefreshControl() Implements IWADParameterUC.RefreshControl
         RefreshControl()
     End Sub
 
@@ -277,7 +277,7 @@ Partial Public Class CtlColorField
             Log.Debug.Exception(ex, Nothing)
         End Try
     End Sub
-    Private Sub IWADParameter_DetachNode() Implements WADServices.IWADParameterUC.DetachNode
+    Private Sub IWADParameter_DetachNode() Implements IWADParameterUC.DetachNode
         DetachNode()
     End Sub
 
@@ -285,7 +285,7 @@ Partial Public Class CtlColorField
         RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(mPSParameter))
     End Sub
 
-    Public Sub setNodeAgain(iNewWadParameterInstance As WADServices.WADcParameterInstance) Implements WADServices.IWADParameterUC.setNodeAgain
+    Public Sub setNodeAgain(iNewWadParameterInstance As WADServices.WADcParameterInstance) Implements IWADParameterUC.setNodeAgain
         Log.Debug.Fail("NIY: setNodeAgain" & Me.GetType.Name, "")
     End Sub
 

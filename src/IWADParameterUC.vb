@@ -19,6 +19,7 @@ Friend Interface IWADParameterUC
     Property Height() As Integer
     ReadOnly Property CanXShrink() As Boolean
     ReadOnly Property CanYShrink() As Boolean
+    ReadOnly Property UC() As Control
 
     ''' <summary>
     ''' Height comes before width here, unlike the Width and Height properties.

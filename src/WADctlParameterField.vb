@@ -56,13 +56,13 @@ Public Class WADctlParameterField
     Dim i_mVHSubdialog As Boolean = False
 
 #Region "Events"
-    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler
-    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler
-    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler
+    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
+    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
     Dim mAttributeVal As IWADParameterUC
 
 #Region "WADparameterUCImpl"
-    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler
+    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
 
     Private i_mPSParameter As WADcParameterInstance
 
@@ -118,7 +118,7 @@ Public Class WADctlParameterField
 #End Region
 
 #Region "IWADParameterUC methods"
-    Friend ReadOnly Property UC() As System.Windows.Forms.Control
+    Friend ReadOnly Property UC() As System.Windows.Forms.Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get
@@ -303,7 +303,7 @@ Public Class WADctlParameterField
         End Set
     End Property
 
-    Public Property EctlPanel() As System.Windows.Forms.Panel
+    Public Property EctlPanel() As System.Windows.Forms.Panel Implements WADfieldctlServices.IWADFieldCtl.EctlPanel
         Get
             Return ctlPanel
         End Get
@@ -311,7 +311,7 @@ Public Class WADctlParameterField
             ctlPanel = Value
         End Set
     End Property
-    Public Property EctlText() As WADctlQSTextBox
+    Public Property EctlText() As WADctlQSTextBox Implements WADfieldctlServices.IWADFieldCtl.EctlText
         Get
             Return ctlText
         End Get
@@ -319,7 +319,7 @@ Public Class WADctlParameterField
             ctlText = Value
         End Set
     End Property
-    Public Property EctlTSDD() As WADctlTSDDComboBox
+    Public Property EctlTSDD() As WADctlTSDDComboBox Implements WADfieldctlServices.IWADFieldCtl.EctlTSDD
         Get
             Return ctlTSDD
         End Get

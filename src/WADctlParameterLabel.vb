@@ -12,9 +12,9 @@ Public Class WADctlParameterLabel
     Inherits Panel
     Implements IWADParameterUC
 
-    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler
-    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler
-    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler
+    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
+    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
     Dim mAttributeVal As IWADParameterUC
 
     Public Sub New()
@@ -73,13 +73,13 @@ Public Class WADctlParameterLabel
     End Function
 
 
-    Friend ReadOnly Property UC() As Control
+    Friend ReadOnly Property UC() As Control Implements IWADParameterUC.UC
         Get
             UC = CType(Me, Control)
         End Get
     End Property
 
-    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler
+    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
 
     ''' <summary>
     ''' Always reports 16. Setting any other value throws, so callers cannot resize the row

@@ -105,9 +105,9 @@ Partial Public Class WADctlParameterLine
     '------------------------
     ' (3,1) Source/Event Management
     '------------------------
-    Friend Shadows Event PostUpdate As IWADParameterUC.PostUpdateEventHandler
-    Friend Shadows Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler
-    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler
+    Friend Shadows Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
+    Friend Shadows Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
 
     Private mAttributeVal As IWADParameterUC
 
@@ -153,7 +153,7 @@ Partial Public Class WADctlParameterLine
 
 #Region "Overriders for UCs"
 
-    Friend ReadOnly Property UC() As Control
+    Friend ReadOnly Property UC() As Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get
@@ -161,7 +161,7 @@ Partial Public Class WADctlParameterLine
     '------------------------
     '(4.1) Prop/Methods related to PUC
     '------------------------
-    Friend Shadows Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler
+    Friend Shadows Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
     Public Shadows Property Height() As Integer Implements IWADParameterUC.Height
         Get
             Return 16
@@ -400,7 +400,7 @@ Partial Public Class WADctlParameterLine
             ctlColField = Value
         End Set
     End Property
-    Friend Property EctlPanel() As Panel
+    Friend Property EctlPanel() As Panel Implements WADfieldctlServices.IWADFieldCtl.EctlPanel
         Get
             Return ctlPanel
         End Get
@@ -408,7 +408,7 @@ Partial Public Class WADctlParameterLine
             ctlPanel = value
         End Set
     End Property
-    Friend Property EctlText() As WADctlQSTextBox
+    Friend Property EctlText() As WADctlQSTextBox Implements WADfieldctlServices.IWADFieldCtl.EctlText
         Get
             Return ctlText
         End Get
@@ -416,7 +416,7 @@ Partial Public Class WADctlParameterLine
             ctlText = Value
         End Set
     End Property
-    Friend Property EctlTSDD() As WADctlTSDDComboBox
+    Friend Property EctlTSDD() As WADctlTSDDComboBox Implements WADfieldctlServices.IWADFieldCtl.EctlTSDD
         Get
             Return ctlTSDD
         End Get

@@ -135,7 +135,7 @@ Partial Public Class WADctlPropertiesPanel
 
 #Region " Public variables of this control "
 
-    Friend ReadOnly Property UC() As Control
+    Friend ReadOnly Property UC() As Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get

@@ -198,7 +198,7 @@ Public Class WADctlPropertiesTable
                     Return lctp
 
                 Case WADcMDParam.EnumAttributeDisplayCategory.WADCollectionSubDialogLine
-                    Dim lctp As IWADParameterUC = New CtlCompCollSubDialogLine(nd, mXP, mYP, mWidth, 16, iFirstColWidthRec)
+                    Dim lctp As IWADParameterUC = WADctlParameterLine.GetLine(nd, mXP, mYP, mWidth, 16, True, iFirstColWidthRec, iLevel, False)
                     If Not NoDock Then lctp.UC.Dock = DockStyle.Top
                     ctlme.Controls.Add(lctp.UC)
                     ctlme.Controls.SetChildIndex(lctp.UC, 0)
@@ -216,7 +216,7 @@ Public Class WADctlPropertiesTable
                     Return lctp
 
                 Case WADcMDParam.EnumAttributeDisplayCategory.WADCollectionOrderedCollectionLine
-                    Dim lctp As IWADParameterUC = New CtlCompCollSubDialogLine(nd, mXP, mYP, mWidth, 16, iFirstColWidthRec)
+                    Dim lctp As IWADParameterUC = WADctlParameterLine.GetLine(nd, mXP, mYP, mWidth, 16, True, iFirstColWidthRec, iLevel, False)
                     If Not NoDock Then lctp.UC.Dock = DockStyle.Top
                     ctlme.Controls.Add(lctp.UC)
                     ctlme.Controls.SetChildIndex(lctp.UC, 0)
@@ -232,7 +232,7 @@ Public Class WADctlPropertiesTable
                     SetTabIndices(lctp)
                     Return lctp
                 Case WADcMDParam.EnumAttributeDisplayCategory.Choice2, WADcMDParam.EnumAttributeDisplayCategory.Choice
-                    Dim lctp As IWADParameterUC = New ctlChoiceVertical(nd, mXP, mYP, mWidth, 16, iFirstColWidthRec)
+                    Dim lctp As IWADParameterUC = New WADctlParameterCompositeVerticalBox(nd, mXP, mYP, mWidth, 16, iFirstColWidthRec)
                     If Not NoDock Then lctp.UC.Dock = DockStyle.Top
                     ctlme.Controls.Add(lctp.UC)
                     ctlme.Controls.SetChildIndex(lctp.UC, 0)

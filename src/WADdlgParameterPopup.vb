@@ -38,11 +38,11 @@ Public Class WADdlgParameterPopup
         SetNode(iParam, False)
     End Sub
 
-    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler
+    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
 
-    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler
+    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
 
-    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
 
     Private mAttributeVal As IWADParameterUC
     ''' <summary>
@@ -71,13 +71,13 @@ Public Class WADdlgParameterPopup
         RaiseEvent PostUpdate(Me, New IPUCUpdateChangeEventArgs(CType(Me, IWADParameterUC), DirectCast(e, System.Windows.Forms.Control), DirectCast(eTag, com.sap.bi.et.wad.WADServices.WADcParameterInstance)))
     End Sub
 
-    Friend ReadOnly Property UC() As System.Windows.Forms.Control
+    Friend ReadOnly Property UC() As System.Windows.Forms.Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get
     End Property
 
-    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler
+    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
 
     Private mXP As Integer
     Private mYP As Integer

@@ -20,6 +20,9 @@ Friend Class WADfieldctlServices
 
     Partial Friend Interface IWADFieldCtl
         Property EctlColField() As CtlColorField
+        Property EctlText() As WADctlQSTextBox
+        Property EctlTSDD() As WADctlTSDDComboBox
+        Property EctlPanel() As Panel
         Overloads Property EctlCheck() As WADctlQSCheckBox
         Property EbtnMoreFH() As Button
         Property mPSParameter() As WADcParameterInstance

@@ -35,12 +35,12 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
     end sub
 
     ''PSP UC Declarations
-    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler
-    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler
-    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler
+    Friend Event PostUpdate As IWADParameterUC.PostUpdateEventHandler Implements IWADParameterUC.PostUpdate
+    Friend Event PriorUpdate As IWADParameterUC.PriorUpdateEventHandler Implements IWADParameterUC.PriorUpdate
+    Friend Event DisplayParameterExplanation As IWADParameterUC.DisplayParameterExplanationEventHandler Implements IWADParameterUC.DisplayParameterExplanation
     Private mAttributeVal As IWADParameterUC
 
-    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler
+    Friend Event UCSizeChanged As IWADParameterUC.UCSizeChangedEventHandler Implements IWADParameterUC.UCSizeChanged
     Private mPSParameter As WADcParameterInstance
 
 
@@ -63,7 +63,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
         RaiseEvent PostUpdate(me, new IPUCUpdateChangeEventArgs(Me, CType(e, Control), CType(eTag, WADcParameterInstance)))
     End sub
 
-    Friend ReadOnly Property UC() As System.Windows.Forms.Control
+    Friend ReadOnly Property UC() As System.Windows.Forms.Control Implements IWADParameterUC.UC
         Get
             Return Me
         End Get
