@@ -528,6 +528,7 @@ Public Class WADctlPropertiesTable
             Me.SuspendLayout()
             pnlChildren.SuspendLayout()
             ClearScreen()
+            mXP = 0 : mYP = 0
             c = iXMLNode
             ' The leading // searches from the document root, not from iXMLNode. It yields the
             ' first element child of the first bi:parameterset in document order.

@@ -176,7 +176,7 @@ Namespace com.sap.bi.et.wad.WADServices
                     End If
                 Case WADcMDParam.EnumAttributeDisplayCategory.WADCollectionSubDialogLine, WADcMDParam.EnumAttributeDisplayCategory.WADCollectionOrderedCollectionLine
                     If iIsTopLevel Then Return WADcMDParam.EnumAttributeDisplayCategory.Collection
-                Case WADcMDParam.EnumAttributeDisplayCategory.WADNormalLine, WADcMDParam.EnumAttributeDisplayCategory.WADNothingDisplay
+                Case WADcMDParam.EnumAttributeDisplayCategory.WADNormalLine
                 Case Else
                     ' A field has room for one line: anything larger opens as a sub-dialog.
                     If iAsField Then Return WADcMDParam.EnumAttributeDisplayCategory.WADNopLine
@@ -514,7 +514,7 @@ Namespace com.sap.bi.et.wad.WADServices
             mElement = iElement
         End Sub
 
-        ''' <summary>Loads the item-type definitions; without a call, ItemTypeDefinitions.xml beside this assembly is read.</summary>
+        ''' <summary>Loads the item-type definitions; without a call, ItemTypeDefinitions.xml in the program's folder is read.</summary>
         Public Shared Sub LoadDefinitions(ByVal iFileName As String)
             Dim lDoc As New XmlDocument()
             lDoc.Load(iFileName)
@@ -523,7 +523,7 @@ Namespace com.sap.bi.et.wad.WADServices
 
         Friend Shared Function GetItemType(ByVal iType As String) As WADcMDParam
             If smDefinitions Is Nothing Then
-                LoadDefinitions(Path.Combine(Path.GetDirectoryName(GetType(WADcMDParam).Assembly.Location), "ItemTypeDefinitions.xml"))
+                LoadDefinitions(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml"))
             End If
             Dim lElement As XmlElement = CType(smDefinitions.SelectSingleNode("/definitions/itemtype[@name='" & iType.Replace("'", "") & "']"), XmlElement)
             If lElement Is Nothing Then Throw New InvalidOperationException("No definition of the item type " & iType)
