@@ -654,7 +654,7 @@ Public Class ctlOrderedCollectionBox
         ' = 3 rows.
         mCount = pnlPanelContent.Controls.Count - mLabelLineOffset - 1
         AdjustButtonVisibility()
-        txtLabel.Text = mPSParameter.LabelDescription & " (" & mCount & ")"
+        txtLabel.Text = mPSParameter.LabelText & " (" & mCount & ")"
         SetLabelFont()
     End Sub
 

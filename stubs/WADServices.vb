@@ -235,7 +235,8 @@ Namespace com.sap.bi.et.wad.WADServices
 
         Public Shadows ReadOnly Property IsReadOnly() As Boolean
             Get
-                Return MDParam.Flag("readonly")
+                ' The rows and children of a read-only parameter are fixed too.
+                Return MDParam.Flag("readonly") OrElse (ParentParam IsNot Nothing AndAlso ParentParam.IsReadOnly)
             End Get
         End Property
 
@@ -413,20 +414,32 @@ Namespace com.sap.bi.et.wad.WADServices
             Else
                 AppendChild(lRow)
             End If
+            Renumber()
         End Sub
 
         Public Sub DeleteRow(ByVal iRow As WADcParameterInstance)
             If iRow.ParentNode Is Me Then RemoveChild(iRow)
+            Renumber()
         End Sub
 
         Public Sub moveRowUp(ByVal iRow As WADcParameterInstance)
             Dim lPrev As WADcParameterInstance = PreviousRow(iRow)
             If lPrev IsNot Nothing Then InsertBefore(RemoveChild(iRow), lPrev)
+            Renumber()
         End Sub
 
         Public Sub moveRowDown(ByVal iRow As WADcParameterInstance)
             Dim lNext As WADcParameterInstance = PreviousRow(iRow, True)
             If lNext IsNot Nothing Then InsertAfter(RemoveChild(iRow), lNext)
+            Renumber()
+        End Sub
+
+        ''' <summary>Records the number of each real row again after the rows changed.</summary>
+        Private Sub Renumber()
+            Dim lRows As ArrayList = ChildParams
+            For i As Integer = 1 To lRows.Count - 1
+                CType(lRows(i), WADcParameterInstance).setIndex(i)
+            Next
         End Sub
 
         Private Function PreviousRow(ByVal iRow As WADcParameterInstance, Optional ByVal iNext As Boolean = False) As WADcParameterInstance
@@ -445,6 +458,7 @@ Namespace com.sap.bi.et.wad.WADServices
             mCollection = Nothing
             lCollection.mTemplate = Nothing
             lCollection.AppendChild(Me)
+            lCollection.Renumber()
         End Sub
 
         ''' <summary>A new template row for this collection, made from its row definition.</summary>
@@ -523,7 +537,7 @@ Namespace com.sap.bi.et.wad.WADServices
 
         Friend Shared Function GetItemType(ByVal iType As String) As WADcMDParam
             If smDefinitions Is Nothing Then
-                LoadDefinitions(Path.Combine(Path.GetDirectoryName(GetType(WADcMDParam).Assembly.Location), "ItemTypeDefinitions.xml"))
+                LoadDefinitions(Path.Combine(Path.GetDirectoryName(New Uri(GetType(WADcMDParam).Assembly.CodeBase).LocalPath), "ItemTypeDefinitions.xml"))
             End If
             Dim lElement As XmlElement = CType(smDefinitions.SelectSingleNode("/definitions/itemtype[@name='" & iType.Replace("'", "") & "']"), XmlElement)
             If lElement Is Nothing Then Throw New InvalidOperationException("No definition of the item type " & iType)
