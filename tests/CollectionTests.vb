@@ -222,4 +222,58 @@ Public Class CollectionTests
         End Try
     End Sub
 
+    ''' <summary>The NAME column of each row of COLUMNS, in document order.</summary>
+    Private Function ColumnNames(ByVal iColumns As WADcParameterInstance) As String
+        Return String.Join(",", iColumns.ChildNodes.OfType(Of WADcParameterInstance)().Select(Function(p) p.SelectSingleNode("bi:param[@name='NAME']/@value", PSParameterSet.cNSMGR).Value))
+    End Function
+
+    <Fact>
+    Public Sub RowsNeverPassTheHeaderOrTheStarRow()
+        Dim lForm As Form = Nothing
+        Try
+            Dim lColumns As WADcParameterInstance = Param(LoadSample(), "COLUMNS")
+            Dim lBox As ctlOrderedCollectionBox = ShowBox(lColumns, lForm)
+            Dim lHeader As CtlCollectionLine = Lines(lBox)(0)
+            ClickRow(lBox, 1)
+            lBox.btnMoveRowUp.PerformClick()
+            Assert.Equal("Region,Revenue", ColumnNames(lColumns))
+            ClickRow(lBox, 1)
+            ClickRow(lBox, 2)
+            lBox.btnMoveRowDown.PerformClick()
+            Assert.Equal("Region,Revenue", ColumnNames(lColumns))
+            Assert.Equal(",1,2,*", Numbers(lBox))
+            ' The "*" row and the header cannot be selected or deleted.
+            ClickRow(lBox, 3)
+            Assert.False(Lines(lBox)(3).Selected)
+            PressKey(NumberButton(Lines(lBox)(3)), Keys.Delete)
+            PressKey(NumberButton(lHeader), Keys.Delete)
+            Assert.Equal(4, Lines(lBox).Count)
+            ' Deleting the first row and adding one at the end keep the header on top.
+            PressKey(NumberButton(Lines(lBox)(1)), Keys.Delete)
+            lBox.btnNewRow.PerformClick()
+            Assert.Equal("Revenue,%NV%", ColumnNames(lColumns))
+            Assert.Equal(",1,2,*", Numbers(lBox))
+            Assert.Same(lHeader, Lines(lBox)(0))
+        Finally
+            If lForm IsNot Nothing Then lForm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WithStableIndexesADeletedRowKeepsItsLine()
+        Dim lForm As Form = Nothing
+        Try
+            PubSettings.AppSettings.CollectionsStableIndex = True
+            Dim lSeries As WADcParameterInstance = Param(LoadSample(), "SERIES")
+            Dim lBox As ctlOrderedCollectionBox = ShowBox(lSeries, lForm)
+            ClickRow(lBox, 0)
+            lBox.btnDeleteRow.PerformClick()
+            Assert.Equal("Plan,Forecast", RowValues(lSeries))
+            Assert.Equal("1,2,3,*", Numbers(lBox))
+        Finally
+            PubSettings.AppSettings.CollectionsStableIndex = False
+            If lForm IsNot Nothing Then lForm.Close()
+        End Try
+    End Sub
+
 End Class
