@@ -523,7 +523,7 @@ Namespace com.sap.bi.et.wad.WADServices
 
         Friend Shared Function GetItemType(ByVal iType As String) As WADcMDParam
             If smDefinitions Is Nothing Then
-                LoadDefinitions(Path.Combine(Path.GetDirectoryName(GetType(WADcMDParam).Assembly.Location), "ItemTypeDefinitions.xml"))
+                LoadDefinitions(Path.Combine(Path.GetDirectoryName(New Uri(GetType(WADcMDParam).Assembly.CodeBase).LocalPath), "ItemTypeDefinitions.xml"))
             End If
             Dim lElement As XmlElement = CType(smDefinitions.SelectSingleNode("/definitions/itemtype[@name='" & iType.Replace("'", "") & "']"), XmlElement)
             If lElement Is Nothing Then Throw New InvalidOperationException("No definition of the item type " & iType)
