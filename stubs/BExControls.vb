@@ -39,6 +39,15 @@ Namespace com.sap.bi.et.common.BExControls
             MyBase.Text = iText
         End Sub
 
+        ''' <summary>
+        ''' Ctrl+Space types a space on Windows; under Mono on X11 it arrives as character 0, so it
+        ''' is handed on as the space the callers' key handlers look for.
+        ''' </summary>
+        Protected Overrides Function ProcessKeyEventArgs(ByRef m As Message) As Boolean
+            If m.Msg = &H102 AndAlso m.WParam = IntPtr.Zero AndAlso (ModifierKeys And Keys.Control) = Keys.Control Then m.WParam = New IntPtr(32)
+            Return MyBase.ProcessKeyEventArgs(m)
+        End Function
+
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If Not Char.IsControl(e.KeyChar) AndAlso Not Accepts(e.KeyChar) Then e.Handled = True
             If e.KeyChar = ChrW(8) AndAlso RestrictionMode = IBExBCRestriction.BExBCRestrictionMode.NoPromptNorEmpty _
