@@ -260,7 +260,7 @@ Public Class WADctlParameterField
         RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(mPSParameter))
     End Sub
 
-    Private Sub ctlTSDD_TSDDGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlTSDD.GotFocus
+    Private Sub ctlTSDD_TSDDGotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ctlTSDD.TSDDGotFocus
         RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(mPSParameter))
     End Sub
 

@@ -85,6 +85,7 @@ Namespace com.sap.bi.et.common.BExControls.BExBCTwoColumnDD
             Controls.Add(mEdit)
             Controls.Add(mButton)
             AddHandler mButton.Click, Sub() OpenList()
+            AddHandler mButton.Paint, Sub(s, e) ControlPaint.DrawComboButton(e.Graphics, mButton.ClientRectangle, ButtonState.Normal)
             AddHandler mEdit.KeyDown, AddressOf Edit_KeyDown
             AddHandler mEdit.GotFocus, Sub(s, e) OnGotFocus(e)
             AddHandler mEdit.DoubleClick, Sub(s, e) OnDoubleClick(e)
@@ -100,7 +101,9 @@ Namespace com.sap.bi.et.common.BExControls.BExBCTwoColumnDD
                 oDataSourceSetByMe = True
                 mDataSource = value
                 Dim lRow As IBExCBItemKeyText = BExHistoryEnabledSet.IListGetKeyEntry(value, mKey)
-                If lRow IsNot Nothing Then SetCurrent(lRow, mKey, lRow.ToString())
+                ' As a bound combo box, a list given while no row is current shows its first row.
+                If lRow Is Nothing AndAlso mCurrent Is Nothing AndAlso mKey = "" AndAlso value IsNot Nothing AndAlso value.Count > 0 Then lRow = CType(value(0), IBExCBItemKeyText)
+                If lRow IsNot Nothing Then SetCurrent(lRow, lRow.getKey(), lRow.ToString())
                 oDataSourceSetByMe = False
             End Set
         End Property

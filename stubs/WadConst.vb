@@ -83,9 +83,14 @@ Namespace com.sap.bi.et.wad.wadconst
         End Sub
     End Class
 
-    ''' <summary>Shows the designer's dialogs modally and returns their result.</summary>
+    ''' <summary>
+    ''' Shows the designer's dialogs modally and returns their result. A dialog is shown at the size it
+    ''' was laid out for: its content is built before it loads, and Mono's wider default font would
+    ''' otherwise scale that content a second time.
+    ''' </summary>
     Public Class WADDialogStarter
         Public Shared Function ShowDialog(ByVal iDlg As Form, ByVal iOwner As IWin32Window, ByVal iArg3 As Object, ByVal iArg4 As Object) As DialogResult
+            iDlg.AutoScale = False
             Return iDlg.ShowDialog(iOwner)
         End Function
 

@@ -1,0 +1,204 @@
+Imports System.IO
+
+''' <summary>
+''' Value help: the drop-downs (job 8), the "..." value help dialog (job 9) and the sub-dialog popup
+''' (job 10), driven through the grid as the host fills it with the sample.
+''' </summary>
+Public Class ValueHelpTests
+
+#Region "Helpers"
+    ''' <summary>Reads the item-type definitions beside the tests (the default path is lost to shadow copies).</summary>
+    Private Shared Sub UseDefinitions(Optional ByVal iFile As String = Nothing)
+        WADcMDParam.LoadDefinitions(If(iFile, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml")))
+    End Sub
+
+    ''' <summary>The parameter set in a grid on a form, as the example host shows it.</summary>
+    Private Shared Function ShowGrid(ByVal iSet As WADcParameterSet, ByRef oTable As WADctlPropertiesTable) As Form
+        oTable = New WADctlPropertiesTable()
+        oTable.Dock = DockStyle.Fill
+        Dim lForm As Form = Show(oTable, 420, 760)
+        oTable.SetParameterset(iSet, oTable.Width, 1)
+        Pump()
+        Return lForm
+    End Function
+
+    ''' <summary>The editor line of a parameter below iRoot.</summary>
+    Private Shared Function LineOf(ByVal iRoot As Control, ByVal iParam As WADcParameterInstance) As WADctlParameterLine
+        Return FindAll(Of WADctlParameterLine)(iRoot).Find(Function(l) l.EctlText.Tag Is iParam OrElse (l.EctlTSDD IsNot Nothing AndAlso l.EctlTSDD.Tag Is iParam))
+    End Function
+
+    ''' <summary>Records "prior value" and "post value" for each update the editor reports.</summary>
+    Private Shared Function Track(ByVal iEditor As IWADParameterUC, ByVal iParam As WADcParameterInstance) As List(Of String)
+        Dim lEvents As New List(Of String)
+        AddHandler iEditor.PriorUpdate, Sub(s, a) lEvents.Add("prior " & iParam.Value)
+        AddHandler iEditor.PostUpdate, Sub(s, a) lEvents.Add("post " & iParam.Value)
+        Return lEvents
+    End Function
+
+    ''' <summary>Runs iAction once from a timer tick, that is while a modal window is open.</summary>
+    Private Shared Sub Later(ByVal iAction As Action)
+        Dim lTimer As New Timer()
+        lTimer.Interval = 200
+        AddHandler lTimer.Tick, Sub()
+                                    lTimer.Stop()
+                                    iAction()
+                                End Sub
+        lTimer.Start()
+    End Sub
+
+    ''' <summary>Disposes the form and any window a failed step left open.</summary>
+    Private Shared Sub CloseAll(ByVal iForm As Form)
+        For Each lForm As Form In New ArrayList(Application.OpenForms)
+            lForm.Dispose()
+        Next
+        iForm.Dispose()
+    End Sub
+
+    ''' <summary>Answers every message box while it runs, counting them.</summary>
+    Private Shared Function DismissMessages(ByVal iMessages As List(Of String)) As Timer
+        Dim lTimer As New Timer()
+        lTimer.Interval = 100
+        AddHandler lTimer.Tick, Sub()
+                                    Dim lBox As Form = OpenForm("MessageBoxForm")
+                                    If lBox Is Nothing Then Return
+                                    iMessages.Add(lBox.Text)
+                                    FindAll(Of Button)(lBox)(0).PerformClick()
+                                End Sub
+        lTimer.Start()
+        Return lTimer
+    End Function
+
+    Private Shared Function OpenForm(ByVal iName As String) As Form
+        For Each lForm As Form In Application.OpenForms
+            If lForm.Name = iName OrElse lForm.GetType().Name = iName Then Return lForm
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Opens the drop-down's list with its button and picks the row of the key with Enter.</summary>
+    Private Shared Sub PickRow(ByVal iCombo As WADctlTSDDComboBox, ByVal iKey As String)
+        FindAll(Of Button)(iCombo)(0).PerformClick()
+        Pump()
+        Dim lList As ListBox = FindAll(Of ListBox)(OpenForm("BExBCTwoColumnDropDownList"))(0)
+        For i As Integer = 0 To lList.Items.Count - 1
+            If lList.Items(i).ToString().StartsWith(iKey & " ") Then lList.SelectedIndex = i
+        Next
+        PressKey(lList, Keys.Enter)
+    End Sub
+#End Region
+
+    <Fact>
+    Public Sub DropDownPickWritesKeyAndText()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lParam As WADcParameterInstance = Param(lSet, "ALIGNMENT")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Try
+            Dim lLine As WADctlParameterLine = LineOf(lTable, lParam)
+            Dim lEdit As TextBox = FindAll(Of TextBox)(lLine.EctlTSDD)(0)
+            Assert.Equal("Center", lEdit.Text)
+            lEdit.Focus()
+            Pump()
+            Dim lEvents As List(Of String) = Track(lLine, lParam)
+            PickRow(lLine.EctlTSDD, "RIGHT")
+            Assert.Equal("RIGHT", lParam.Value)
+            Assert.Equal("Right", lParam.GetAttribute("text"))
+            Assert.Equal("Right", lEdit.Text)
+            Assert.Equal({"prior CENTER", "post RIGHT"}, lEvents.ToArray())
+            Assert.Equal(WADPropertyGridColors.cBGColorDifferent, lLine.EctlTSDD.BackColor)
+        Finally
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ListBoxPickWritesKeyAndText()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lParam As WADcParameterInstance = Param(lSet, "CHART_TYPE")
+        Dim lPanel As New Panel()
+        Dim lForm As Form = Show(lPanel, 300, 100)
+        Try
+            Dim lBox As New WADctlTSDDListBox(lParam, lPanel)
+            lBox.Focus()
+            Pump()
+            Assert.Equal(4, lBox.Items.Count)
+            lBox.SelectedIndex = 3
+            Assert.Equal("PIE", lParam.Value)
+            Assert.Equal("Pie chart", lParam.GetAttribute("text"))
+            Assert.Equal(WADPropertyGridColors.cBGColorDifferent, lBox.BackColor)
+        Finally
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ValueHelpButtonWritesChosenValue()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lParam As WADcParameterInstance = Param(lSet, "DATA_PROVIDER")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Try
+            Dim lLine As WADctlParameterLine = LineOf(lTable, lParam)
+            Dim lEvents As List(Of String) = Track(lLine, lParam)
+            Later(Sub()
+                      Dim lDialog As Form = OpenForm("F4ParamDialog")
+                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
+                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
+                  End Sub)
+            lLine.EbtnMoreFH.PerformClick()
+            Assert.Null(OpenForm("F4ParamDialog"))
+            Assert.Equal("DP_2", lParam.Value)
+            Assert.Equal("Costs", lParam.GetAttribute("text"))
+            Assert.Equal("DP_2", lLine.EctlText.Text)
+            Assert.Equal({"prior DP_1", "post DP_2"}, lEvents.ToArray())
+        Finally
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SubDialogLineEditsInPopupThatOnlyOkCloses()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lFileName As WADcParameterInstance = Param(lSet, "EXPORT_OPTIONS/FILE_NAME")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Dim lMessages As New List(Of String)
+        Dim lDismiss As Timer = DismissMessages(lMessages)
+        Try
+            Dim lLine As WADctlParameterLine = LineOf(lTable, Param(lSet, "EXPORT_OPTIONS"))
+            Assert.False(lLine.EctlText.Enabled)
+            Assert.True(lLine.EbtnMoreFH.Visible)
+            Dim lShown As New List(Of String)
+            Dim lWrittenAtOnce As String = Nothing
+            Dim lOpenAfterCloseBox As Boolean
+            Later(Sub()
+                      Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
+                      ' The popup shows the parameter's content, not another sub-dialog line.
+                      For Each lChild As WADfieldctlServices.IWADFieldCtl In FindAll(Of WADctlParameterLine)(lPopup)
+                          lShown.Add(lChild.mPSParameter.ParamName)
+                      Next
+                      TypeText(FindAll(Of WADctlQSTextBox)(lPopup).Find(Function(t) t.Tag Is lFileName), "report")
+                      lWrittenAtOnce = lFileName.Value
+                      lPopup.Close()
+                      lOpenAfterCloseBox = OpenForm("WADdlgParameterPopup") IsNot Nothing
+                      FindAll(Of Button)(lPopup).Find(Function(b) b.Name = "btnOK").PerformClick()
+                  End Sub)
+            lLine.EbtnMoreFH.PerformClick()
+            Assert.Null(OpenForm("WADdlgParameterPopup"))
+            Assert.Equal({"FILE_NAME", "FORMAT"}, lShown.ToArray())
+            Assert.Equal("report", lWrittenAtOnce)
+            ' Only the close box said that the changes cannot be cancelled; OK closed at once.
+            Assert.True(lOpenAfterCloseBox)
+            Assert.Equal(1, lMessages.Count)
+            Assert.Equal("report", lFileName.Value)
+        Finally
+            lDismiss.Dispose()
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+End Class
