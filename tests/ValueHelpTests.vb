@@ -1,4 +1,5 @@
 Imports System.IO
+Imports com.sap.bi.et.wad.wadconst
 
 ''' <summary>
 ''' Value help: the drop-downs (job 8), the "..." value help dialog (job 9) and the sub-dialog popup
@@ -85,6 +86,16 @@ Public Class ValueHelpTests
         Next
         PressKey(lList, Keys.Enter)
     End Sub
+
+    ''' <summary>A parameter set of one item with the given definitions (params of item type T) and values.</summary>
+    Private Shared Function SmallSet(ByVal iDefinitions As String, ByVal iParams As String) As WADcParameterSet
+        Dim lDir As String = Path.Combine(Path.GetTempPath(), "ValueHelpTests")
+        Directory.CreateDirectory(lDir)
+        File.WriteAllText(Path.Combine(lDir, "defs.xml"), "<definitions><itemtype name=""T"">" & iDefinitions & "</itemtype></definitions>")
+        File.WriteAllText(Path.Combine(lDir, "set.xml"), "<bi:bisp xmlns:bi=""" & PSParameterSet.cNamespace & """><bi:item type=""T"" name=""T_1""><bi:parameterset><bi:param name=""ITEM"">" & iParams & "</bi:param></bi:parameterset></bi:item></bi:bisp>")
+        UseDefinitions(Path.Combine(lDir, "defs.xml"))
+        Return New WADcParameterSet(Path.Combine(lDir, "set.xml"))
+    End Function
 #End Region
 
     <Fact>
@@ -175,13 +186,16 @@ Public Class ValueHelpTests
             Dim lShown As New List(Of String)
             Dim lWrittenAtOnce As String = Nothing
             Dim lOpenAfterCloseBox As Boolean
+            Dim lEditorLeft As Integer = -1
             Later(Sub()
                       Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
                       ' The popup shows the parameter's content, not another sub-dialog line.
                       For Each lChild As WADfieldctlServices.IWADFieldCtl In FindAll(Of WADctlParameterLine)(lPopup)
                           lShown.Add(lChild.mPSParameter.ParamName)
                       Next
-                      TypeText(FindAll(Of WADctlQSTextBox)(lPopup).Find(Function(t) t.Tag Is lFileName), "report")
+                      Dim lEditor As WADctlQSTextBox = FindAll(Of WADctlQSTextBox)(lPopup).Find(Function(t) t.Tag Is lFileName)
+                      lEditorLeft = lPopup.RectangleToClient(lEditor.RectangleToScreen(lEditor.ClientRectangle)).Left
+                      TypeText(lEditor, "report")
                       lWrittenAtOnce = lFileName.Value
                       lPopup.Close()
                       lOpenAfterCloseBox = OpenForm("WADdlgParameterPopup") IsNot Nothing
@@ -190,11 +204,130 @@ Public Class ValueHelpTests
             lLine.EbtnMoreFH.PerformClick()
             Assert.Null(OpenForm("WADdlgParameterPopup"))
             Assert.Equal({"FILE_NAME", "FORMAT"}, lShown.ToArray())
+            Assert.InRange(lEditorLeft, 0, 600) ' inside the 692 pixels of the popup
             Assert.Equal("report", lWrittenAtOnce)
             ' Only the close box said that the changes cannot be cancelled; OK closed at once.
             Assert.True(lOpenAfterCloseBox)
             Assert.Equal(1, lMessages.Count)
             Assert.Equal("report", lFileName.Value)
+        Finally
+            lDismiss.Dispose()
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DropDownModesAndStates()
+        Dim lSet As WADcParameterSet = SmallSet(
+            "<param name=""UNIT"" type=""VHDropDown"" f4type=""UNITS"" default=""PX"" defaulttext=""Pixels""><value key=""PX"" text=""Pixels""/><value key=""CM"" text=""Centimetres""/></param>" &
+            "<param name=""SIDE"" type=""VHDropDown"" f4type=""LI"" default=""L"" defaulttext=""Left""><value key=""L"" text=""Left""/><value key=""R"" text=""Right""/></param>",
+            "<bi:param name=""UNIT"" value=""PX"" text=""Pixels""/><bi:param name=""SIDE"" value=""R"" text=""Right""/>")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = Nothing
+        PubSettings.AppSettings.ExpertMode = True
+        Try
+            lForm = ShowGrid(lSet, lTable)
+            ' Expert mode and an F4 type other than "LI": a typed key is written, in the warning colour as it is not in the list.
+            Dim lUnit As WADctlTSDDComboBox = LineOf(lTable, Param(lSet, "UNIT")).EctlTSDD
+            Dim lEdit As TextBox = FindAll(Of TextBox)(lUnit)(0)
+            lEdit.Focus()
+            Pump()
+            TypeText(lEdit, "EM")
+            PressKey(lEdit, Keys.Enter)
+            Assert.Equal("EM", Param(lSet, "UNIT").Value)
+            Assert.Equal(WADPropertyGridColors.cFGColorWarning, lUnit.ForeColor)
+            ' A list ("LI") stays pick-only in expert mode.
+            Dim lSide As WADctlTSDDComboBox = LineOf(lTable, Param(lSet, "SIDE")).EctlTSDD
+            Dim lSideEdit As TextBox = FindAll(Of TextBox)(lSide)(0)
+            lSideEdit.Focus()
+            Pump()
+            Assert.True(lSideEdit.ReadOnly)
+            ' Picking the "not set" row writes not set and shows the default in the not-set colours.
+            PickRow(lSide, "%NV%")
+            Assert.True(Param(lSet, "SIDE").IsNotSet)
+            Assert.Equal("Left (default)", lSideEdit.Text)
+            Assert.Equal(WADPropertyGridColors.cFGColorNotSet, lSide.ForeColor)
+        Finally
+            PubSettings.AppSettings.ExpertMode = False
+            UseDefinitions()
+            If lForm IsNot Nothing Then CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DropDownFieldShowsExplanationWhenItsValueHelpLoads()
+        Dim lSet As WADcParameterSet = SmallSet(
+            "<param name=""NOTE"" type=""varname"" explanation=""A note.""/>" &
+            "<param name=""BOX"" type=""UNKNOWN"" category=""WADCompositionLabelLine""><param name=""SIDE"" type=""VHDropDown"" f4type=""LI"" explanation=""Side of the box.""><value key=""L"" text=""Left""/></param></param>",
+            "<bi:param name=""NOTE"" value=""x""/><bi:param name=""BOX"" value=""%NV%""><bi:param name=""SIDE"" value=""%NV%""/></bi:param>")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = Nothing
+        Try
+            lForm = ShowGrid(lSet, lTable)
+            Dim lExplanation As TextBoxBase = FindAll(Of TextBoxBase)(lTable).Find(Function(t) t.Name = "txtParamExplanation")
+            LineOf(lTable, Param(lSet, "NOTE")).EctlText.Focus()
+            Pump()
+            Assert.Equal("A note.", lExplanation.Text)
+            ' Hovering a field's drop-down loads its value help (TSDDGotFocus) without focusing it.
+            Raise(FindAll(Of WADctlParameterField)(lTable)(0).EctlTSDD, "OnMouseEnter", EventArgs.Empty)
+            Assert.Equal("Side of the box.", lExplanation.Text)
+        Finally
+            UseDefinitions()
+            If lForm IsNot Nothing Then CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ValueHelpCancelWritesNothingAndOkRefreshesDropDown()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Try
+            Dim lProvider As WADctlParameterLine = LineOf(lTable, Param(lSet, "DATA_PROVIDER"))
+            Later(Sub()
+                      Dim lDialog As Form = OpenForm("F4ParamDialog")
+                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
+                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "Cancel").PerformClick()
+                  End Sub)
+            lProvider.EbtnMoreFH.PerformClick()
+            Assert.Equal("<bi:param name=""DATA_PROVIDER"" value=""DP_1"" text=""Sales"" />", Param(lSet, "DATA_PROVIDER").OuterXml.Replace(" xmlns:bi=""" & PSParameterSet.cNamespace & """", ""))
+            Assert.Equal("DP_1", lProvider.EctlText.Text)
+            ' On a drop-down line the chosen value shows in the drop-down.
+            Dim lAlignment As WADctlParameterLine = LineOf(lTable, Param(lSet, "ALIGNMENT"))
+            Later(Sub()
+                      Dim lDialog As Form = OpenForm("F4ParamDialog")
+                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 1
+                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
+                  End Sub)
+            lAlignment.EbtnMoreFH.PerformClick()
+            Assert.Equal("LEFT", Param(lSet, "ALIGNMENT").Value)
+            Assert.Equal("Left", FindAll(Of TextBox)(lAlignment.EctlTSDD)(0).Text)
+        Finally
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CollectionSubDialogLineOpensCollectionInPopup()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lCommand As WADcParameterInstance = Param(lSet, "COMMANDS/COMMAND")
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Dim lDismiss As Timer = DismissMessages(New List(Of String))
+        Try
+            Dim lLine As WADctlParameterLine = LineOf(lTable, Param(lSet, "COMMANDS"))
+            Dim lBoxes As Integer = -1
+            Later(Sub()
+                      Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
+                      lBoxes = FindAll(Of ctlOrderedCollectionBox)(lPopup).Count
+                      TypeText(FindAll(Of WADctlQSTextBox)(lPopup).Find(Function(t) t.Tag Is lCommand), "CLOSE")
+                      FindAll(Of Button)(lPopup).Find(Function(b) b.Name = "btnOK").PerformClick()
+                  End Sub)
+            lLine.EbtnMoreFH.PerformClick()
+            Assert.Equal(1, lBoxes)
+            Assert.Equal("CLOSE", lCommand.Value)
         Finally
             lDismiss.Dispose()
             CloseAll(lForm)
