@@ -240,7 +240,7 @@ Public Class WADctlParameterCompositeLine
 		End If
 
 		If mColumns > PSParameterSet.cCompositeMaxColsCompact Then
-			SetNodeAlternative(nd, mCount, mALtTexts)
+			SetNodeAlternative(iNode, mCount, mALtTexts)
 			Exit Sub
 		End If
 		' Counting restarts so the real pass places columns from slot 0. Hidden children return 0
@@ -340,9 +340,7 @@ Public Class WADctlParameterCompositeLine
 
 	Private Sub btnMore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMore.Click
 		Dim dlg As New WADdlgParameterPopup
-		' Tag must hold a WADcParameterInstance or Nothing, because anything else makes the cast
-		' throw.
-		dlg.SetNode(CType(Me.Tag, WADcParameterInstance), False)
+		dlg.SetNode(mPSParameter, False)
 		AddHandler CType(dlg, IWADParameterUC).PriorUpdate, AddressOf EchoPriorUpdate
 
 		' function which handles the dialog depending on the WAD mode set (Browser dependent!)

@@ -158,11 +158,11 @@ Public Class WADctlParameterCompositeVerticalBox
     End Sub
 
 
-    Private Sub EchoPriorUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs)
+    Private Sub EchoPriorUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs) Handles pnlChildren.PriorUpdate
         RaiseEvent PriorUpdate(Me, args)
     End Sub
 
-    Private Sub EchoPostUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs)
+    Private Sub EchoPostUpdate(ByVal e As Object, ByVal args As IPUCUpdateChangeEventArgs) Handles pnlChildren.PostUpdate
         RaiseEvent PostUpdate(Me, args)
     End Sub
 

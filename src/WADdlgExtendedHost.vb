@@ -173,9 +173,9 @@ Public Class WADdlgExtendedHost
 		If nd Is Nothing Then Return 0
 
 		If iSimul Then
-			' Each child adds "ParamName=first value (LabelText)" to the summary, and every
+			' Each child adds "ParamName=value (LabelText)" to the summary, and every
 			' non-null child counts as one column.
-			eAltText = nd.ParamName & "=" & nd.Value(0) & " (" & nd.LabelText & ")"
+			eAltText = nd.ParamName & "=" & nd.Value & " (" & nd.LabelText & ")"
 			Return 1
 
 		Else
@@ -239,7 +239,7 @@ Public Class WADdlgExtendedHost
 		' child editors are created.
 		If mColumns > PSParameterSet.cCompositeMaxColsCompact Then
 			' too many - just add the texts as additional info (or revert to BIR2 format)
-            SetNodeAlternative(elColSub, mCount, eAltText)
+            SetNodeAlternative(iNode, mCount, eAltText)
 			Return
 		End If
 
@@ -260,15 +260,16 @@ Public Class WADdlgExtendedHost
 		Dim nCtrlPrio As Control
 		Dim mCount As Integer = 0
 
-		' Only child editors are repositioned, in Controls order. The label and the button are
-		' skipped and do not advance the column index.
+		' Only child editors are repositioned. Controls holds them last added first, so the first
+		' one found takes the rightmost slot. The label and the button are skipped and do not
+		' advance the column index.
 		For Each nCtrlPrio In MyBase.Controls
 			If TypeOf nCtrlPrio Is IWADParameterUC Then
 				Dim wadCtrlPrio As IWADParameterUC = CType(nCtrlPrio, IWADParameterUC)
 				Dim mY, mX, mW As Integer
 				mY = mYP
 				mW = mColWidth
-				mX = mXP + mColWidth * mCount
+				mX = mXP + mColWidth * (mColumns - 1 - mCount)
 				wadCtrlPrio.UC.Left = mX
 				wadCtrlPrio.UC.Width = mColWidth
 				mCount += 1
