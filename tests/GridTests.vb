@@ -14,8 +14,7 @@ Public Class GridTests
     Private Shared Function Names(ByVal iTable As WADctlPropertiesTable) As List(Of String)
         Dim lNames As New List(Of String)
         For i As Integer = iTable.pnlChildren.Controls.Count - 1 To 0 Step -1
-            Dim lParam As WADcParameterInstance = ParamOf(iTable.pnlChildren.Controls(i))
-            lNames.Add(If(lParam Is Nothing, "?", lParam.ParamName))
+            lNames.Add(ParamOf(iTable.pnlChildren.Controls(i)).ParamName)
         Next
         Return lNames
     End Function
@@ -26,7 +25,8 @@ Public Class GridTests
             Dim lField As Reflection.FieldInfo = lType.GetField(lName, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             If lField IsNot Nothing AndAlso lField.GetValue(iEditor) IsNot Nothing Then Return CType(lField.GetValue(iEditor), WADcParameterInstance)
         Next
-        Return Nothing
+        ' A composite line that fits keeps only its fields: the parameter is their parent.
+        Return CType(ParamOf(FindAll(Of WADctlParameterField)(iEditor)(0)).ParentNode, WADcParameterInstance)
     End Function
 
     <Fact>
