@@ -314,6 +314,8 @@ Namespace com.sap.bi.et.wad.WADServices
 
         Public Function ValueText(Optional ByVal iForDisplay As Boolean = False) As String
             If iForDisplay AndAlso PubSettings.AppSettings.TechNameMode Then Return Value
+            ' Shown while not set: the default's text.
+            If iForDisplay AndAlso IsNotSet AndAlso Not HasAttribute("text") Then Return IndeterminedText
             Return GetAttribute("text")
         End Function
 
