@@ -22,26 +22,13 @@ Public Class CompositeTests
         Return FindAll(Of WADctlQSTextBox)(iRoot).Find(Function(b) b.Tag Is iParam)
     End Function
 
-    Private Shared Function FillTable(ByVal iSet As WADcParameterSet, ByRef eTable As WADctlPropertiesTable) As Form
-        eTable = New WADctlPropertiesTable()
-        eTable.Dock = DockStyle.Fill
-        Dim lForm As Form = Show(eTable)
-        eTable.SetParameterset(iSet, eTable.Width, 1)
-        Pump()
-        Return lForm
-    End Function
-
     ''' <summary>
-    ''' Runs iOpen, which shows the modal popup; a timer runs iInPopup in it and presses OK. Under Mono
-    ''' the OK button's DialogResult runs the closing check before its click handler, so the message
-    ''' box shown then is pressed away by a second timer.
+    ''' Runs iOpen, which shows the modal popup; a timer runs iInPopup in it and presses OK.
     ''' </summary>
     Private Shared Sub WithPopup(ByVal iOpen As Action, ByVal iInPopup As Action(Of WADdlgParameterPopup))
         Dim lError As Exception = Nothing
         Dim lPopupTimer As New Timer()
-        Dim lMessageTimer As New Timer()
         lPopupTimer.Interval = 300
-        lMessageTimer.Interval = 300
         AddHandler lPopupTimer.Tick,
             Sub()
                 Dim lPopup As WADdlgParameterPopup = Application.OpenForms.OfType(Of WADdlgParameterPopup)().FirstOrDefault()
@@ -54,18 +41,11 @@ Public Class CompositeTests
                 End Try
                 lPopup.btnOK.PerformClick()
             End Sub
-        AddHandler lMessageTimer.Tick,
-            Sub()
-                Dim lMessage As Form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal AndAlso Not TypeOf f Is WADdlgParameterPopup)
-                If lMessage IsNot Nothing Then FindAll(Of Button)(lMessage)(0).PerformClick()
-            End Sub
         lPopupTimer.Start()
-        lMessageTimer.Start()
         Try
             iOpen()
         Finally
             lPopupTimer.Stop()
-            lMessageTimer.Stop()
         End Try
         If lError IsNot Nothing Then Throw lError
     End Sub
@@ -125,7 +105,7 @@ Public Class CompositeTests
     Public Sub VerticalBoxEditsItsChildrenAndRemembersItsExpandState()
         Dim lSet As WADcParameterSet = LoadSample()
         Dim lTable As WADctlPropertiesTable = Nothing
-        Dim lForm As Form = FillTable(lSet, lTable)
+        Dim lForm As Form = ShowGrid(lSet, lTable)
         Try
             Dim lBoxes As List(Of WADctlParameterCompositeVerticalBox) = FindAll(Of WADctlParameterCompositeVerticalBox)(lTable)
             Assert.Equal({"Selection", "Sorting", "Tooltip"}, lBoxes.ConvertAll(Function(b) b.txtLabel.Text).OrderBy(Function(t) t))
@@ -159,7 +139,7 @@ Public Class CompositeTests
         Dim lCommands As WADcParameterInstance = Param(lSet, "COMMANDS")
         Dim lTemplate As WADcParameterInstance = CType(lCommands.ChildParams(0), WADcParameterInstance)
         Dim lTable As WADctlPropertiesTable = Nothing
-        Dim lForm As Form = FillTable(lSet, lTable)
+        Dim lForm As Form = ShowGrid(lSet, lTable)
         Try
             Dim lLine As WADctlParameterLine = FindAll(Of WADctlParameterLine)(lTable).Find(Function(l) l.ctlLabel.Text = "Commands")
             WithPopup(Sub() lLine.btnMoreFH.PerformClick(),

@@ -6,16 +6,6 @@ Imports com.sap.bi.et.wad.wadconst
 ''' </summary>
 Public Class EditingTests
 
-    ''' <summary>Shows the sample in a grid; the caller closes the form.</summary>
-    Private Shared Function ShowGrid(ByVal iSet As WADcParameterSet, ByRef oTable As WADctlPropertiesTable) As Form
-        oTable = New WADctlPropertiesTable()
-        oTable.Dock = DockStyle.Fill
-        Dim lForm As Form = Show(oTable, 420, 760)
-        oTable.SetParameterset(iSet, oTable.Width, 1)
-        Pump()
-        Return lForm
-    End Function
-
     ''' <summary>The grid's editor (line or field) of the parameter.</summary>
     Private Shared Function EditorOf(ByVal iRoot As Control, ByVal iParam As WADcParameterInstance) As WADfieldctlServices.IWADFieldCtl
         For Each lCtl As Control In FindAll(Of Control)(iRoot)

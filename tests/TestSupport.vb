@@ -31,6 +31,16 @@ Public Module TestSupport
         Return lForm
     End Function
 
+    ''' <summary>The parameter set in a grid on a form, filled as the example host fills it; the caller closes the form.</summary>
+    Public Function ShowGrid(ByVal iSet As WADcParameterSet, ByRef oTable As WADctlPropertiesTable) As Form
+        oTable = New WADctlPropertiesTable()
+        oTable.Dock = DockStyle.Fill
+        Dim lForm As Form = Show(oTable, 420, 760)
+        oTable.SetParameterset(iSet, oTable.Width, 1)
+        Pump()
+        Return lForm
+    End Function
+
     Public Sub Pump()
         For i As Integer = 1 To 5
             Application.DoEvents()

@@ -13,16 +13,6 @@ Public Class ValueHelpTests
         WADcMDParam.LoadDefinitions(If(iFile, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml")))
     End Sub
 
-    ''' <summary>The parameter set in a grid on a form, as the example host shows it.</summary>
-    Private Shared Function ShowGrid(ByVal iSet As WADcParameterSet, ByRef oTable As WADctlPropertiesTable) As Form
-        oTable = New WADctlPropertiesTable()
-        oTable.Dock = DockStyle.Fill
-        Dim lForm As Form = Show(oTable, 420, 760)
-        oTable.SetParameterset(iSet, oTable.Width, 1)
-        Pump()
-        Return lForm
-    End Function
-
     ''' <summary>The editor line of a parameter below iRoot.</summary>
     Private Shared Function LineOf(ByVal iRoot As Control, ByVal iParam As WADcParameterInstance) As WADctlParameterLine
         Return FindAll(Of WADctlParameterLine)(iRoot).Find(Function(l) l.EctlText.Tag Is iParam OrElse (l.EctlTSDD IsNot Nothing AndAlso l.EctlTSDD.Tag Is iParam))
@@ -304,32 +294,6 @@ Public Class ValueHelpTests
             Assert.Equal("LEFT", Param(lSet, "ALIGNMENT").Value)
             Assert.Equal("Left", FindAll(Of TextBox)(lAlignment.EctlTSDD)(0).Text)
         Finally
-            CloseAll(lForm)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub CollectionSubDialogLineOpensCollectionInPopup()
-        UseDefinitions()
-        Dim lSet As WADcParameterSet = LoadSample()
-        Dim lCommand As WADcParameterInstance = Param(lSet, "COMMANDS/COMMAND")
-        Dim lTable As WADctlPropertiesTable = Nothing
-        Dim lForm As Form = ShowGrid(lSet, lTable)
-        Dim lDismiss As Timer = DismissMessages(New List(Of String))
-        Try
-            Dim lLine As WADctlParameterLine = LineOf(lTable, Param(lSet, "COMMANDS"))
-            Dim lBoxes As Integer = -1
-            Later(Sub()
-                      Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
-                      lBoxes = FindAll(Of ctlOrderedCollectionBox)(lPopup).Count
-                      TypeText(FindAll(Of WADctlQSTextBox)(lPopup).Find(Function(t) t.Tag Is lCommand), "CLOSE")
-                      FindAll(Of Button)(lPopup).Find(Function(b) b.Name = "btnOK").PerformClick()
-                  End Sub)
-            lLine.EbtnMoreFH.PerformClick()
-            Assert.Equal(1, lBoxes)
-            Assert.Equal("CLOSE", lCommand.Value)
-        Finally
-            lDismiss.Dispose()
             CloseAll(lForm)
         End Try
     End Sub
