@@ -30,15 +30,12 @@ Namespace com.sap.bi.et.wad.WADServices
     Public Class WADKeyValueSet
         Inherits ArrayList
 
-        Public ReadOnly Name As String
-        Public ReadOnly IsKeyValue As Boolean
         ''' <summary>Bit 64 or 128: the value help is not available.</summary>
         Public ResultSubrc As Integer
         Public ResultMessages As String = ""
 
+        ''' <summary>The name and the key-value kind of a result are not kept: rows carry their own key and text.</summary>
         Public Sub New(ByVal iName As String, Optional ByVal iIsKeyValue As Boolean = False)
-            Name = iName
-            IsKeyValue = iIsKeyValue
         End Sub
 
         Public Overloads Function Add(ByVal iSeq As Long, ByVal iLevel As Integer, ByVal iRowId As String, ByVal iKey As String, ByVal iText As String,
