@@ -425,13 +425,13 @@ Namespace com.sap.bi.et.wad.WADServices
         End Sub
 
         Public Sub moveRowUp(ByVal iRow As WADcParameterInstance)
-            Dim lPrev As WADcParameterInstance = PreviousRow(iRow)
+            Dim lPrev As WADcParameterInstance = NeighbourRow(iRow, False)
             If lPrev IsNot Nothing Then InsertBefore(RemoveChild(iRow), lPrev)
             Renumber()
         End Sub
 
         Public Sub moveRowDown(ByVal iRow As WADcParameterInstance)
-            Dim lNext As WADcParameterInstance = PreviousRow(iRow, True)
+            Dim lNext As WADcParameterInstance = NeighbourRow(iRow, True)
             If lNext IsNot Nothing Then InsertAfter(RemoveChild(iRow), lNext)
             Renumber()
         End Sub
@@ -444,7 +444,7 @@ Namespace com.sap.bi.et.wad.WADServices
             Next
         End Sub
 
-        Private Function PreviousRow(ByVal iRow As WADcParameterInstance, Optional ByVal iNext As Boolean = False) As WADcParameterInstance
+        Private Function NeighbourRow(ByVal iRow As WADcParameterInstance, ByVal iNext As Boolean) As WADcParameterInstance
             If iRow.ParentNode IsNot Me Then Return Nothing
             Dim lNode As XmlNode = If(iNext, iRow.NextSibling, iRow.PreviousSibling)
             While lNode IsNot Nothing AndAlso Not TypeOf lNode Is WADcParameterInstance

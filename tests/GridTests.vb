@@ -32,10 +32,9 @@ Public Class GridTests
     <Fact>
     Public Sub FillBuildsOneEditorPerVisibleParameterByCategory()
         Dim lSet As WADcParameterSet = LoadSample()
-        Dim lTable As New WADctlPropertiesTable()
-        Dim lForm As Form = Show(lTable)
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
         Try
-            lTable.SetParameterset(lSet, 400, 1)
             Dim lNames As List(Of String) = Names(lTable)
             Assert.Equal(28, lNames.Count)
             Assert.Equal("ITEM_TITLE", lNames(0))
@@ -101,10 +100,9 @@ Public Class GridTests
     <Fact>
     Public Sub FocusOrClickOnAnEditorShowsItsExplanation()
         Dim lSet As WADcParameterSet = LoadSample()
-        Dim lTable As New WADctlPropertiesTable()
-        Dim lForm As Form = Show(lTable)
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
         Try
-            lTable.SetParameterset(lSet, 400, 1)
             Dim lWidth As WADctlParameterLine = FindAll(Of WADctlParameterLine)(lTable).Find(Function(l) ParamOf(l).ParamName = "WIDTH")
             lWidth.EctlText.Focus()
             Pump()
