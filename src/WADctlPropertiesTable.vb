@@ -386,11 +386,15 @@ Public Class WADctlPropertiesTable
             Me.SuspendLayout()
             pnlChildren.SuspendLayout()
             ClearScreen()
-            If iParameterRoot Is Nothing Then Exit Sub
 
             ' Position and width are reset before each fill. The width is always 200 here, so the
             ' first column defaults to 100 pixels.
             mXP = 0 : mYP = 0 : mWidth = 200
+            ' An empty fill leaves an empty grid and resumes the layout suspended above.
+            If iParameterRoot Is Nothing Then
+                SetSizeOfTheChildren()
+                Exit Sub
+            End If
             li = iParameterRoot
             For Each lparInst In li.ChildParams
                 ' A child is shown only if it passes the group filter and has something visible
@@ -473,8 +477,8 @@ Public Class WADctlPropertiesTable
     ''' </blockquote>
     ''' </remarks>
     Public Sub SetGroupFilter(ByVal iPositiveGroups() As String, ByVal iNegativeGroups() As String)
-        ' Only the array references are kept and nothing is rebuilt here. Only SetRootParameter
-        ' consults them, on its next call.
+        ' Only the array references are kept and nothing is rebuilt here. Both SetRootParameter
+        ' and SetParameterset(XmlNode) consult them, on their next call.
         mPosGroupFilter = iPositiveGroups
         mNegGroupFilter = iNegativeGroups
     End Sub
@@ -530,9 +534,9 @@ Public Class WADctlPropertiesTable
             ClearScreen()
             mXP = 0 : mYP = 0
             c = iXMLNode
-            ' The leading // searches from the document root, not from iXMLNode. It yields the
-            ' first element child of the first bi:parameterset in document order.
-            pS = c.SelectSingleNode("//bi:parameterset/bi:*[1]", PSParameterSet.cNSMGR)
+            ' The search stays inside iXMLNode. It yields the first element child of the first
+            ' bi:parameterset below it in document order.
+            pS = c.SelectSingleNode(".//bi:parameterset/bi:*[1]", PSParameterSet.cNSMGR)
 
             If pS Is Nothing Then
                 ' Without a parameterset, the node itself is used if it is an item, command,
@@ -544,14 +548,20 @@ Public Class WADctlPropertiesTable
                 End If
             End If
 
-            If pS Is Nothing Then Exit Sub
+            If Not pS Is Nothing Then pchildren = pS.SelectNodes("bi:param", PSParameterSet.cNSMGR)
 
-            pchildren = pS.SelectNodes("bi:param", PSParameterSet.cNSMGR)
-
-            If pchildren Is Nothing Then Exit Sub
+            ' An empty fill leaves an empty grid, resumes the layout suspended above and turns the
+            ' notice off.
+            If pchildren Is Nothing Then
+                SetSizeOfTheChildren()
+                SetRefresh(False)
+                Exit Sub
+            End If
             ' Each bi:param node is converted to WADcParameterInstance. A node of another type
             ' throws, and the catch below ends the fill.
             For Each lparInstance In pchildren
+                ' The same group filter and visibility test as in SetRootParameter.
+                If Not (isNotHidden(lparInstance) AndAlso lparInstance.HasVisibleChildren) Then Continue For
                 litp = AddControl(CType(pnlChildren, Control), mXP, mYP, mWidth, mFirstColWidthRec, lparInstance, iLevel)
                 If Not litp Is Nothing Then
                     AddHandler litp.UCSizeChanged, AddressOf Me.Handle_UCSizeChanged

@@ -97,6 +97,52 @@ Public Class GridTests
         End Try
     End Sub
 
+    ''' <summary>A parameter set read from a bisp document holding the given items.</summary>
+    Private Shared Function LoadItems(ByVal iItems As String) As WADcParameterSet
+        Dim lFile As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(lFile, "<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & iItems & "</bi:bisp>")
+        Return New WADcParameterSet(lFile)
+    End Function
+
+    <Fact>
+    Public Sub FillFromAnItemNodeShowsThatItemsParametersOfTheFilteredGroups()
+        Dim lSet As WADcParameterSet = LoadItems( _
+            "<bi:item type=""CHART"" name=""C1""><bi:parameterset><bi:param name=""ITEM""><bi:param name=""ITEM_TITLE"" value=""One""/><bi:param name=""WIDTH"" value=""1""/></bi:param></bi:parameterset></bi:item>" & _
+            "<bi:item type=""CHART"" name=""C2""><bi:parameterset><bi:param name=""ITEM""><bi:param name=""HEIGHT"" value=""2""/><bi:param name=""DATA_PROVIDER"" value=""DP_1""/><bi:param name=""OPACITY"" value=""0.5""/></bi:param></bi:parameterset></bi:item>")
+        Dim lTable As New WADctlPropertiesTable()
+        Dim lForm As Form = Show(lTable)
+        Try
+            lTable.SetGroupFilter(New String() {"GENERAL"}, Nothing)
+            lTable.SetParameterset(lSet.Document.SelectNodes("//bi:item", PSParameterSet.cNSMGR)(1), 400, 1)
+            Assert.Equal(New String() {"HEIGHT", "OPACITY"}, Names(lTable).ToArray())
+        Finally
+            lForm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyFillLeavesTheGridReadyForTheNextFill()
+        Dim lEmpty As WADcParameterSet = LoadItems("<bi:item type=""CHART"" name=""C1""><bi:parameterset/></bi:item>")
+        Dim lTable As New WADctlPropertiesTable()
+        lTable.Dock = DockStyle.Fill
+        Dim lForm As Form = Show(lTable)
+        Try
+            lTable.SetParameterset(lEmpty, 400, 1)
+            lTable.SetParameterset(CType(lEmpty.Document, XmlNode), 400, 1)
+            Assert.Empty(lTable.pnlChildren.Controls)
+            Assert.False(lTable.pnlInfo.Visible)
+
+            lTable.SetParameterset(LoadSample(), 400, 1)
+            Pump()
+            For Each lEditor As IWADParameterUC In Editors(lTable)
+                Assert.Equal(lTable.pnlChildren.ClientSize.Width, lEditor.UC.Width)
+            Next
+            Assert.True(lTable.pnlChildren.ClientSize.Width > 300)
+        Finally
+            lForm.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub FocusOrClickOnAnEditorShowsItsExplanation()
         Dim lSet As WADcParameterSet = LoadSample()
