@@ -281,7 +281,7 @@ Partial Public Class CtlColorField
         DetachNode()
     End Sub
 
-    Private Sub CtlColorField_GotFocus(sender As Object, e As EventArgs) Handles MyBase.GotFocus
+    Private Sub CtlColorField_GotFocus(sender As Object, e As EventArgs) Handles MyBase.GotFocus, ctlText.GotFocus
         RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(mPSParameter))
     End Sub
 

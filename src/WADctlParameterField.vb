@@ -66,7 +66,7 @@ Public Class WADctlParameterField
 
     Private i_mPSParameter As WADcParameterInstance
 
-    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As IParameterExplanationEventArgs)
+    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As IParameterExplanationEventArgs) Handles ctlColField.DisplayParameterExplanation
         RaiseEvent DisplayParameterExplanation(Me, args)
     End Sub
 

@@ -111,7 +111,7 @@ Partial Public Class WADctlParameterLine
 
     Private mAttributeVal As IWADParameterUC
 
-    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As IParameterExplanationEventArgs)
+    Friend Sub EchoDisplayParameterExplanation(ByVal e As Object, ByVal args As IParameterExplanationEventArgs) Handles ctlColField.DisplayParameterExplanation
 
         ' The incoming sender is dropped and this row is raised as sender instead.
         RaiseEvent DisplayParameterExplanation(Me, args)

@@ -138,6 +138,23 @@ Public Class EditingTests
         End Try
     End Sub
 
+    ' Job 3 on the colour line
+    <Fact>
+    Public Sub FocusInTheColourFieldShowsItsExplanation()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Try
+            EditorOf(lTable, Param(lSet, "WIDTH")).EctlText.Focus()
+            Pump()
+            EditorOf(lTable, Param(lSet, "BACKGROUND_COLOR")).EctlColField.ctlText.Focus()
+            Pump()
+            Assert.Equal("A colour name, #RRGGBB, (R,G,B), automatic or transparent.", lTable.txtParamExplanation.Text)
+        Finally
+            lForm.Close()
+        End Try
+    End Sub
+
     ' Job 11
     <Fact>
     Public Sub ShortcutsGiveHelpAndToggleTheModes()
