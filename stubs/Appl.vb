@@ -49,27 +49,33 @@ Namespace com.sap.bi.et.common.appl
     End Enum
 
     ''' <summary>
-    ''' The application's busy flag: while one user action runs, another is blocked.
+    ''' The application's busy flag: while one user action runs, another on its window is blocked.
+    ''' A modal dialog that the action shows is part of it: while that dialog holds the window, an
+    ''' action started in the dialog runs, and its own Busy/Free pair leaves the outer action busy.
     ''' </summary>
     Public Class State
-        Private Shared mBusy As Boolean
-        Private Shared mBusyCtl As Control
+        Private Shared ReadOnly mBusyCtls As New Collections.Generic.Stack(Of Control)
 
         Public Shared Function isBlocked(ByVal iShowMessage As Boolean) As Boolean
-            If mBusy AndAlso iShowMessage Then Log.Trace.Fail("Blocked: another action is running")
-            Return mBusy
+            Dim lBlocked As Boolean = False
+            If mBusyCtls.Count > 0 Then
+                ' The window of the innermost action takes no input while a modal dialog holds it.
+                Dim lForm As Form = If(mBusyCtls.Peek() Is Nothing, Nothing, mBusyCtls.Peek().FindForm())
+                lBlocked = lForm Is Nothing OrElse lForm.CanFocus
+            End If
+            If lBlocked AndAlso iShowMessage Then Log.Trace.Fail("Blocked: another action is running")
+            Return lBlocked
         End Function
 
         Public Shared Sub Busy(ByVal iCall As [Call], ByVal iText As String, ByVal iCtl As Control)
-            mBusy = True
-            mBusyCtl = iCtl
+            mBusyCtls.Push(iCtl)
             If iCtl IsNot Nothing Then iCtl.Cursor = Cursors.WaitCursor
         End Sub
 
         Public Shared Sub Free()
-            mBusy = False
-            If mBusyCtl IsNot Nothing Then mBusyCtl.Cursor = Cursors.Default
-            mBusyCtl = Nothing
+            If mBusyCtls.Count = 0 Then Return
+            Dim lCtl As Control = mBusyCtls.Pop()
+            If lCtl IsNot Nothing Then lCtl.Cursor = Cursors.Default
         End Sub
     End Class
 

@@ -207,6 +207,31 @@ Public Class ValueHelpTests
     End Sub
 
     <Fact>
+    Public Sub ValueHelpWorksInAPopupThatAValueHelpButtonOpened()
+        UseDefinitions()
+        Dim lSet As WADcParameterSet = LoadSample()
+        Dim lTable As WADctlPropertiesTable = Nothing
+        Dim lForm As Form = ShowGrid(lSet, lTable)
+        Try
+            Later(Sub()
+                      Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
+                      Later(Sub()
+                                Dim lDialog As Form = OpenForm("F4ParamDialog")
+                                If lDialog Is Nothing Then Return
+                                FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
+                                FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
+                            End Sub)
+                      LineOf(lPopup, Param(lSet, "EXPORT_OPTIONS/FORMAT")).EbtnMoreFH.PerformClick()
+                      FindAll(Of Button)(lPopup).Find(Function(b) b.Name = "btnOK").PerformClick()
+                  End Sub)
+            LineOf(lTable, Param(lSet, "EXPORT_OPTIONS")).EbtnMoreFH.PerformClick()
+            Assert.Equal("CSV", Param(lSet, "EXPORT_OPTIONS/FORMAT").Value)
+        Finally
+            CloseAll(lForm)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DropDownModesAndStates()
         Dim lSet As WADcParameterSet = SmallSet(
             "<param name=""UNIT"" type=""VHDropDown"" f4type=""UNITS"" default=""PX"" defaulttext=""Pixels""><value key=""PX"" text=""Pixels""/><value key=""CM"" text=""Centimetres""/></param>" &
