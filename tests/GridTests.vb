@@ -100,7 +100,7 @@ Public Class GridTests
     ''' <summary>A parameter set read from a bisp document holding the given items.</summary>
     Private Shared Function LoadItems(ByVal iItems As String) As WADcParameterSet
         Dim lFile As String = IO.Path.GetTempFileName()
-        IO.File.WriteAllText(lFile, "<bi:bisp xmlns:bi=""http://xml.sap.com/2005/01/bi/wad/bisp"">" & iItems & "</bi:bisp>")
+        IO.File.WriteAllText(lFile, "<bi:bisp xmlns:bi=""" & PSParameterSet.cNamespace & """>" & iItems & "</bi:bisp>")
         Return New WADcParameterSet(lFile)
     End Function
 

@@ -66,6 +66,14 @@ Public Class ValueHelpTests
         Return Nothing
     End Function
 
+    ''' <summary>Picks a row of the open "F4:PARAM" value help dialog and presses a button; no dialog, nothing done.</summary>
+    Private Shared Sub AnswerValueHelp(ByVal iRow As Integer, ByVal iButton As String)
+        Dim lDialog As Form = OpenForm("F4ParamDialog")
+        If lDialog Is Nothing Then Return
+        FindAll(Of ListBox)(lDialog)(0).SelectedIndex = iRow
+        FindAll(Of Button)(lDialog).Find(Function(b) b.Text = iButton).PerformClick()
+    End Sub
+
     ''' <summary>Opens the drop-down's list with its button and picks the row of the key with Enter.</summary>
     Private Shared Sub PickRow(ByVal iCombo As WADctlTSDDComboBox, ByVal iKey As String)
         FindAll(Of Button)(iCombo)(0).PerformClick()
@@ -144,11 +152,7 @@ Public Class ValueHelpTests
         Try
             Dim lLine As WADctlParameterLine = LineOf(lTable, lParam)
             Dim lEvents As List(Of String) = Track(lLine, lParam)
-            Later(Sub()
-                      Dim lDialog As Form = OpenForm("F4ParamDialog")
-                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
-                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
-                  End Sub)
+            Later(Sub() AnswerValueHelp(2, "OK"))
             lLine.EbtnMoreFH.PerformClick()
             Assert.Null(OpenForm("F4ParamDialog"))
             Assert.Equal("DP_2", lParam.Value)
@@ -215,12 +219,7 @@ Public Class ValueHelpTests
         Try
             Later(Sub()
                       Dim lPopup As Form = OpenForm("WADdlgParameterPopup")
-                      Later(Sub()
-                                Dim lDialog As Form = OpenForm("F4ParamDialog")
-                                If lDialog Is Nothing Then Return
-                                FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
-                                FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
-                            End Sub)
+                      Later(Sub() AnswerValueHelp(2, "OK"))
                       LineOf(lPopup, Param(lSet, "EXPORT_OPTIONS/FORMAT")).EbtnMoreFH.PerformClick()
                       FindAll(Of Button)(lPopup).Find(Function(b) b.Name = "btnOK").PerformClick()
                   End Sub)
@@ -300,21 +299,13 @@ Public Class ValueHelpTests
         Dim lForm As Form = ShowGrid(lSet, lTable)
         Try
             Dim lProvider As WADctlParameterLine = LineOf(lTable, Param(lSet, "DATA_PROVIDER"))
-            Later(Sub()
-                      Dim lDialog As Form = OpenForm("F4ParamDialog")
-                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 2
-                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "Cancel").PerformClick()
-                  End Sub)
+            Later(Sub() AnswerValueHelp(2, "Cancel"))
             lProvider.EbtnMoreFH.PerformClick()
             Assert.Equal("<bi:param name=""DATA_PROVIDER"" value=""DP_1"" text=""Sales"" />", Param(lSet, "DATA_PROVIDER").OuterXml.Replace(" xmlns:bi=""" & PSParameterSet.cNamespace & """", ""))
             Assert.Equal("DP_1", lProvider.EctlText.Text)
             ' On a drop-down line the chosen value shows in the drop-down.
             Dim lAlignment As WADctlParameterLine = LineOf(lTable, Param(lSet, "ALIGNMENT"))
-            Later(Sub()
-                      Dim lDialog As Form = OpenForm("F4ParamDialog")
-                      FindAll(Of ListBox)(lDialog)(0).SelectedIndex = 1
-                      FindAll(Of Button)(lDialog).Find(Function(b) b.Text = "OK").PerformClick()
-                  End Sub)
+            Later(Sub() AnswerValueHelp(1, "OK"))
             lAlignment.EbtnMoreFH.PerformClick()
             Assert.Equal("LEFT", Param(lSet, "ALIGNMENT").Value)
             Assert.Equal("Left", FindAll(Of TextBox)(lAlignment.EctlTSDD)(0).Text)
