@@ -308,8 +308,7 @@ Partial Class CtlCollectionLine
     Friend Event MoveDown(ByVal Sender As System.Object, ByVal eArgs As System.EventArgs)
     Friend Sub RaiseMoveDown()
         Select Case fSampleLine
-            ' Only Numbered rows can move down, while MoveUp also accepts UnNumbered rows.
-            Case EnumLineType.Numbered
+            Case EnumLineType.Numbered, EnumLineType.UnNumbered
                 'type
             Case Else
                 Exit Sub

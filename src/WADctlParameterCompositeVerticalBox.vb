@@ -217,12 +217,12 @@ Public Class WADctlParameterCompositeVerticalBox
     Private Sub SetHeightFrommYP()
         ' The expanded height is the children's height plus the 16-pixel header row plus the
         ' trailing gap. With children 80 pixels high it is 80 + 16 + 2 = 98, the content panel is
-        ' 82 and the bracket is 98 - 16 - 2 = 80.
+        ' 82 and the bracket is 98 - 16 - 2 = 80. A collapsed box keeps its 16-pixel height.
         mExpandedHeight = mYP + 16 + cExtraSpaceAfterGroup
-        MyBase.Height = mExpandedHeight
+        If CType(btnExpand.Tag, String) = "-" Then MyBase.Height = mExpandedHeight
         pnlPanelContent.Height = mYP + cExtraSpaceAfterGroup
         CType(pnlChildren, Control).Height = mYP
-        pnlWADODKL.Height = MyBase.Height - 16 - cExtraSpaceAfterGroup
+        pnlWADODKL.Height = mExpandedHeight - 16 - cExtraSpaceAfterGroup
 
         BackColor = WADPropertyGridColors.cBGColorLabel
         pnlChildren.BackColor = WADPropertyGridColors.cBGColorCompositePanel
@@ -408,7 +408,7 @@ Public Class WADctlParameterCompositeVerticalBox
 #End Region
 
 
-    Private Sub GetNthRow(ByVal iIndex As Integer, ByVal eLine As Control, ByVal eNode As XmlNode)
+    Private Sub GetNthRow(ByVal iIndex As Integer, ByRef eLine As Control, ByRef eNode As XmlNode)
         Dim lIdx As Integer = iIndex
         Dim lkz As Control
         For Each lkz In pnlPanelContent.Controls
@@ -461,7 +461,7 @@ Public Class WADctlParameterCompositeVerticalBox
 #Region "Refresh"
     Friend Sub RefreshControl() Implements IWADParameterUC.RefreshControl
         Dim lctl As Control
-        For Each lctl In Controls
+        For Each lctl In pnlPanelContent.Controls
             If TypeOf lctl Is IWADParameterUC Then
                 DirectCast(lctl, IWADParameterUC).RefreshControl()
             End If
@@ -491,7 +491,7 @@ Public Class WADctlParameterCompositeVerticalBox
 
 
     Private Sub btnExpand_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExpand.GotFocus
-        RaiseEvent DisplayParameterExplanation(e, New IParameterExplanationEventArgs(mPSParameter))
+        RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(mPSParameter))
     End Sub
 
     ''' <summary>

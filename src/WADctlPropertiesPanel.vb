@@ -49,7 +49,8 @@ Partial Public Class WADctlPropertiesPanel
 
     ''' <summary>
     ''' With isRoot the instance gets one editor of its own. Otherwise there is one editor per
-    ''' visible child parameter. A null instance just clears the panel.
+    ''' visible child parameter. A null instance, or one without visible children, just clears the
+    ''' panel and resumes its layout.
     ''' </summary>
     Public Sub SetParameterset(ByVal iXMLNode As WADcParameterInstance, ByVal iLevel As Integer, Optional ByVal isRoot As Boolean = False)
         Try
@@ -57,7 +58,10 @@ Partial Public Class WADctlPropertiesPanel
             Me.pnlChildren.SuspendLayout()
             Me.ClearScreen()
             mActualParameterinstance = iXMLNode
-            If iXMLNode Is Nothing Then Exit Sub
+            If iXMLNode Is Nothing Then
+                Me.SetSizeOfTheChildren()
+                Exit Sub
+            End If
 
             Dim aWidth As Integer
             ' Falls back to the default width of 200 when the base width is negative.
@@ -76,7 +80,10 @@ Partial Public Class WADctlPropertiesPanel
                 AddHandler aUC.PostUpdate, AddressOf EchoPostUpdate
             Else
                 Dim aColl As ArrayList = iXMLNode.VisibleChildParams
-                If aColl Is Nothing Then Exit Sub
+                If aColl Is Nothing Then
+                    Me.SetSizeOfTheChildren()
+                    Exit Sub
+                End If
                 Dim aC As WADcParameterInstance
                 For Each aC In aColl
                     Dim aUC As IWADParameterUC = Nothing
@@ -249,7 +256,7 @@ Partial Public Class WADctlPropertiesPanel
 
     Friend Sub RefreshControl() Implements IWADParameterUC.RefreshControl
         Dim aControl As Control
-        For Each aControl In Me.Controls
+        For Each aControl In Me.pnlChildren.Controls
             If TypeOf aControl Is IWADParameterUC Then
                 CType(aControl, IWADParameterUC).RefreshControl()
             End If
@@ -379,11 +386,11 @@ Public Class WADctlQSCheckBox
         Set(ByVal Value As CheckState)
             Select Case Value
                 Case System.Windows.Forms.CheckState.Checked
+                    oIndetermined = False
                     Checked = True
-                    oIndetermined = False
                 Case System.Windows.Forms.CheckState.Unchecked
-                    Checked = False
                     oIndetermined = False
+                    Checked = False
                 Case System.Windows.Forms.CheckState.Indeterminate
                     oIndetermined = True
             End Select

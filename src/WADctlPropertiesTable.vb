@@ -414,6 +414,7 @@ Public Class WADctlPropertiesTable
 
         Catch ex As Exception
             Log.Trace.Fail("Exception in Property Fill " & ex.Message)
+            SetSizeOfTheChildren()
         End Try
     End Sub
 
@@ -574,7 +575,8 @@ Public Class WADctlPropertiesTable
             SetRefresh(False)
         Catch ex As Exception
             Log.Trace.Fail("Exception in Property Fill " & ex.Message)
-            ' The reloading notice is turned off on failure too.
+            ' The layout is resumed and the reloading notice turned off on failure too.
+            SetSizeOfTheChildren()
             SetRefresh(False)
         End Try
     End Sub

@@ -364,7 +364,7 @@ Public Class ctlOrderedCollectionBox
         End If
         SetHeightFrommYP()
         ' The final caption always carries the row count, for example "Targets (3)".
-        txtLabel.Text = iNode.LabelText & " (" & mCount & ")"
+        txtLabel.Text = If(iNode.LabelText = Nothing, iNode.ParamName, iNode.LabelText) & " (" & mCount & ")"
         SetLabelFont()
 
         MakeExpansionDescription()
@@ -399,10 +399,11 @@ Public Class ctlOrderedCollectionBox
             mExpandedHeight += 2
 
         End If
-        MyBase.Height = mExpandedHeight
-        pnlPanelContent.Height = Me.Height
+        ' A collapsed control keeps its 16-pixel height until it is expanded again.
+        If CStr(btnExpand.Tag) = "-" Then MyBase.Height = mExpandedHeight
+        pnlPanelContent.Height = mExpandedHeight
         ' The clipper starts 16 pixels down and leaves a 2-pixel margin.
-        pnlLeftClipper.Height = Me.Height - 16 - 2
+        pnlLeftClipper.Height = mExpandedHeight - 16 - 2
     End Sub
 
     Private Sub SetLabelFont()
@@ -500,6 +501,7 @@ Public Class ctlOrderedCollectionBox
         If WADConst.PubSettings.AppSettings.CollectionsStableIndex Then
         Else
             pnlPanelContent.Controls.Remove(Sender)
+            CType(Sender, Control).Dispose()
 
             alignCollectionMembers()
             RecalcHeightRenumbering()
@@ -604,7 +606,7 @@ Public Class ctlOrderedCollectionBox
         Return False
     End Function
 
-    Private Sub GetNthRow(ByVal iIndex As Integer, ByVal eLine As Control, ByVal eNode As System.Xml.XmlNode)
+    Private Sub GetNthRow(ByVal iIndex As Integer, ByRef eLine As Control, ByRef eNode As System.Xml.XmlNode)
         Dim ix As Integer = iIndex
         For Each cntrl As Control In pnlPanelContent.Controls
             If TypeOf cntrl Is IWADParameterUC Then
@@ -654,7 +656,7 @@ Public Class ctlOrderedCollectionBox
         ' = 3 rows.
         mCount = pnlPanelContent.Controls.Count - mLabelLineOffset - 1
         AdjustButtonVisibility()
-        txtLabel.Text = mPSParameter.LabelText & " (" & mCount & ")"
+        txtLabel.Text = If(mPSParameter.LabelText = Nothing, mPSParameter.ParamName, mPSParameter.LabelText) & " (" & mCount & ")"
         SetLabelFont()
     End Sub
 
@@ -797,8 +799,8 @@ Public Class ctlOrderedCollectionBox
     End Sub
 
     Friend Sub RefreshControl() Implements IWADParameterUC.RefreshControl
-        ' Only direct children of this control are visited, not the lines inside pnlPanelContent.
-        For Each cntrl As Control In Me.Controls
+        ' The lines inside pnlPanelContent are refreshed.
+        For Each cntrl As Control In pnlPanelContent.Controls
             If TypeOf cntrl Is IWADParameterUC Then
                 CType(cntrl, IWADParameterUC).RefreshControl()
             End If
@@ -822,8 +824,8 @@ Public Class ctlOrderedCollectionBox
         End Try
     End Sub
 
-    Private Sub btnExpand_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExpand.GotFocus, btnExpand.GotFocus, btnMoveRowDown.GotFocus, btnMoveRowUp.GotFocus, btnDeleteRow.GotFocus
-        RaiseEvent DisplayParameterExplanation(e, New IParameterExplanationEventArgs(Me.mPSParameter))
+    Private Sub btnExpand_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExpand.GotFocus, btnNewRow.GotFocus, btnMoveRowDown.GotFocus, btnMoveRowUp.GotFocus, btnDeleteRow.GotFocus
+        RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(Me.mPSParameter))
     End Sub
 
 #End Region
@@ -839,7 +841,7 @@ Public Class ctlOrderedCollectionBox
     End Sub
 
     Private Sub txtLabel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLabel.Click
-        RaiseEvent DisplayParameterExplanation(e, New IParameterExplanationEventArgs(Me.mPSParameter))
+        RaiseEvent DisplayParameterExplanation(Me, New IParameterExplanationEventArgs(Me.mPSParameter))
     End Sub
 
     Private Sub MakeExpansionDescription()

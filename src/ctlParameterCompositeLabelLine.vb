@@ -186,8 +186,10 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
             Log.Push("$Composite collection, no columns ! " & iNode.DEBUGSTRING) '=BETATest, should never happen 
             Exit Sub
         End If
-        ' Above the compact limit no columns are built, and only fIsSubDialog is set.
+        ' Above the compact limit no columns are built: the label shows the summary and
+        ' fIsSubDialog is set.
         If mColumns > PSParameterSet.cCompositeMaxColsCompact Then
+            SetNodeAlternative(iNode, mCount, sTexts)
             fIsSubDialog = True
         Else
 
@@ -254,7 +256,8 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
 
     Friend Sub setNodeAgain(ByVal iNewWPC As WADcParameterInstance) Implements IWADParameterUC.setNodeAgain
         mPSParameter = iNewWPC
-        Dim i As Int32 = 0
+        ' The columns were added last first, so the first child's column is at index mColumns - 1.
+        Dim i As Int32 = mColumns - 1
         Dim nd As WADcParameterInstance
         ' Unlike SetNode, nothing is checked for Nothing here, so a Nothing argument or child list
         ' throws.
@@ -262,7 +265,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
             If TypeOf (Me.Controls(i)) Is IWADParameterUC Then
                 CType(Me.Controls(i), IWADParameterUC).setNodeAgain(nd)
             End If
-            i += 1
+            i -= 1
         Next
 
     End Sub

@@ -120,6 +120,9 @@ Public Class CompositeTests
             Dim lExpandedHeight As Integer = lBox.Height
             Raise(lBox.btnExpand, "OnClick", EventArgs.Empty)
             Assert.Equal(16, lBox.Height)
+            ' A child's size change while collapsed keeps the box collapsed.
+            lBox.pnlChildren.Handle_UCSizeChanged()
+            Assert.Equal(16, lBox.Height)
             Dim lHeight As Integer
             Using lAgain As New WADctlParameterCompositeVerticalBox(Param(lSet, "TOOLTIP_SETTINGS"), 0, 0, 300, lHeight)
                 Assert.Equal(16, lHeight)

@@ -271,6 +271,9 @@ Public Class EditingTests
                 lSeen.Add(lShow.Value)
             Next
             Assert.Equal({"%NV%", "", "X"}, lSeen)
+            lCheck.CheckState = CheckState.Indeterminate
+            lCheck.CheckState = CheckState.Unchecked
+            Assert.Equal("Off", lCheck.Text)
 
             Dim lBack As WADcParameterInstance = Param(lSet, "BACKGROUND_COLOR")
             Dim lField As CtlColorField = CType(WADctlParameterField.GetField(lBack, 0, 0, 200, 16, False), CtlColorField)

@@ -129,6 +129,10 @@ Public Class GridTests
         Try
             lTable.SetParameterset(lEmpty, 400, 1)
             lTable.SetParameterset(CType(lEmpty.Document, XmlNode), 400, 1)
+            ' A fill that fails, here on a document that holds no parameter objects, ends the same way.
+            Dim lPlain As New XmlDocument()
+            lPlain.LoadXml("<bi:bisp xmlns:bi=""" & PSParameterSet.cNamespace & """><bi:item><bi:parameterset><bi:param name=""ITEM""><bi:param name=""WIDTH""/></bi:param></bi:parameterset></bi:item></bi:bisp>")
+            lTable.SetParameterset(CType(lPlain, XmlNode), 400, 1)
             Assert.Empty(lTable.pnlChildren.Controls)
             Assert.False(lTable.pnlInfo.Visible)
 
@@ -187,6 +191,14 @@ Public Class GridTests
             lPanel.SetParameterset(Param(lSet, "TOOLTIP_SETTINGS"), 1, True)
             Assert.Equal(1, lPanel.pnlChildren.Controls.Count)
             Assert.IsType(Of WADctlParameterCompositeVerticalBox)(lPanel.pnlChildren.Controls(0))
+
+            ' A refresh reaches the editors inside; an empty fill leaves an empty panel.
+            lPanel.SetParameterset(Param(lSet, "MARGINS"), 1, True)
+            Param(lSet, "MARGINS/TOP").setValue("7", False)
+            lUC.RefreshControl()
+            Assert.Equal("7", FindAll(Of WADctlQSTextBox)(lPanel).Find(Function(b) b.Tag Is Param(lSet, "MARGINS/TOP")).Text)
+            lPanel.SetParameterset(Nothing, 1)
+            Assert.Equal(1, CType(lPanel, Control).Height)
 
             lPanel.SetRefresh(True)
             Assert.True(lPanel.pnlInfo.Visible)
