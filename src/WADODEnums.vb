@@ -100,13 +100,14 @@ Public Class WADODQuadIconButton
 		If BackColor.Equals(SystemColors.Control) And mMouseOver = True Then
 			e.Graphics.FillRectangle(Brushes.Silver, 1, 1, Width - 2, Height - 2)
 		Else
-			e.Graphics.FillRectangle(New SolidBrush(BackColor), 1, 1, Width - 2, Height - 2)
+			Dim b As New SolidBrush(BackColor)
+			e.Graphics.FillRectangle(b, 1, 1, Width - 2, Height - 2)
+			b.Dispose()
 		End If
 
-		' Image takes precedence over ImageList; when the list is used, ImageIndex must be a valid
-		' index into it.
+		' Image takes precedence over ImageList; the list is drawn only when ImageIndex is set.
 		If Image Is Nothing Then
-			If Not ImageList Is Nothing Then
+			If Not ImageList Is Nothing AndAlso ImageIndex >= 0 Then
 				e.Graphics.DrawImage(ImageList.Images(ImageIndex), -1, -1)
 
 			End If
@@ -270,11 +271,13 @@ Public Class WADODQuadButtonIcon2
 		If BackColor.Equals(SystemColors.Control) And mMouseOver = True Then
 			e.Graphics.FillRectangle(Brushes.Silver, 1, 1, Width - 2, Height - 2)
 		Else
-			e.Graphics.FillRectangle(New SolidBrush(BackColor), 1, 1, Width - 2, Height - 2)
+			Dim b As New SolidBrush(BackColor)
+			e.Graphics.FillRectangle(b, 1, 1, Width - 2, Height - 2)
+			b.Dispose()
 		End If
 
 		' Only the ImageList is drawn here; the Image property gets no custom drawing.
-		If Not ImageList Is Nothing Then
+		If Not ImageList Is Nothing AndAlso ImageIndex >= 0 Then
 			e.Graphics.DrawImage(ImageList.Images(ImageIndex), -1, -1)
 
 		End If
@@ -285,17 +288,21 @@ Public Class WADODQuadButtonIcon2
 		Dim myPen As Pen = New Pen(Color1)
 		e.Graphics.DrawLine(myPen, 1, 1, Width - 2, 1)
 		e.Graphics.DrawLine(myPen, 1, 1, 1, Height - 2)
+		myPen.Dispose()
 
 		myPen = New Pen(Color2)
 		e.Graphics.DrawLine(myPen, 0, Height - 2, Width - 2, Height - 2)
 		e.Graphics.DrawLine(myPen, Width - 2, 1, Width - 2, Height - 2)
+		myPen.Dispose()
 
 		If mHasFocus Or Me.Focused Then
 			myPen = New Pen(Color.Black, 1)
 			myPen.DashStyle = Drawing2D.DashStyle.Dot
 			e.Graphics.DrawRectangle(myPen, 2, 2, Width - 5, Height - 5)
+			myPen.Dispose()
 		Else
 			myPen = New Pen(SystemColors.InactiveBorder)
+			myPen.Dispose()
 
 		End If
 
@@ -304,7 +311,7 @@ Public Class WADODQuadButtonIcon2
 		' An empty Text still passes this check and simply draws nothing.
 		If Not Me.Text Is Nothing Then
 			myBrush = New SolidBrush(Me.ForeColor)
-			e.Graphics.DrawString(Me.Text, Me.Font, myBrush, 2, -1)
+			e.Graphics.DrawString(Me.Text, Me.Font, myBrush, 2 + mTextKickX, -1 + mTextKickY)
 			myBrush.Dispose()
 		End If
 

@@ -140,12 +140,14 @@ Public Class WADODKlammer
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
+                b.Dispose()
             ' The top bitmap's first pixel row is stretched over the full height. The bottom
             ' bitmap is then drawn unscaled over the lowest part, so this order keeps it on
             ' top.
             Case EnumDrawingType.Image
 
                 Dim b As New SolidBrush(Me.Color2)
+                b.Dispose()
 
                 e.Graphics.DrawImage(smImgTop, _
                                      New Rectangle(0, 0, CType(Math.Round(Me.smImgTop.Width / 1), Integer), Me.Height), _
@@ -166,11 +168,13 @@ Public Class WADODKlammer
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
+                b.Dispose()
 
                 Dim p As New Pen(Me.Color1)
                 e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                p.Dispose()
 
             ' Outline only, so the panel background shows where the other modes fill.
             Case EnumDrawingType.DiagCircLine
@@ -178,6 +182,7 @@ Public Class WADODKlammer
                 e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                p.Dispose()
 
 
         End Select

@@ -97,6 +97,7 @@ Public Class WADODKlammer2
 
                 Dim p As New Pen(Me.mColor1)
                 e.Graphics.DrawArc(p, 0, 0 - Me.Height, 2 * Me.Width, 2 * Me.Height, 90.0F, 90.0F)
+                p.Dispose()
 
             Case EnumDrawingType.DiagCirc
                 Dim b As New SolidBrush(Me.mColor2)
@@ -107,6 +108,7 @@ Public Class WADODKlammer2
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
+                b.Dispose()
 
             ' The outline is drawn after the fill so it stays visible. The diagonal ends at
             ' (Width*2\3, Height - Width\3), where the arc starts.
@@ -117,11 +119,13 @@ Public Class WADODKlammer2
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
+                b.Dispose()
 
                 Dim p As New Pen(Me.mColor1)
                 e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                p.Dispose()
 
             ' Outline only; the background shows through.
             Case EnumDrawingType.DiagCircLine
@@ -129,6 +133,7 @@ Public Class WADODKlammer2
                 e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                p.Dispose()
 
         End Select
 

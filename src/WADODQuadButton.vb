@@ -69,17 +69,21 @@ Public Class WADODQuadButton
         If Me.BackColor.Equals(SystemColors.Control) And mMouseOver Then
             e.Graphics.FillRectangle(System.Drawing.Brushes.Silver, 1, 1, Me.Width - 2, Me.Height - 2)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), 1, 1, Me.Width - 2, Me.Height - 2)
+            Dim b As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(b, 1, 1, Me.Width - 2, Me.Height - 2)
+            b.Dispose()
         End If
         e.Graphics.DrawRectangle(Pens.Black, 0, 0, Me.Width - 1, Me.Height - 1)
 
         Dim p As New Pen(Me.mColor1)
         e.Graphics.DrawLine(p, 1, 1, Me.Width - 2, 1)
         e.Graphics.DrawLine(p, 1, 1, 1, Me.Height - 2)
+        p.Dispose()
 
         p = New Pen(Me.mColor2)
         e.Graphics.DrawLine(p, 0, Me.Height - 2, Me.Width - 2, Me.Height - 2)
         e.Graphics.DrawLine(p, Me.Width - 2, 1, Me.Width - 2, Me.Height - 2)
+        p.Dispose()
 
         ' HasFocus lets a caller show the focus rectangle on an unfocused button.
         If Me.mHasFocus Or Me.Focused Then
@@ -91,6 +95,7 @@ Public Class WADODQuadButton
         Else
             p = New Pen(SystemColors.InactiveBorder)
         End If
+        p.Dispose()
 
         ' Text starts at (2, -1) whatever TextAlign says, and is not wrapped.
         If Me.Text Is Nothing = False Then

@@ -95,18 +95,22 @@ Public Class WADODQuadButton2
         If Me.BackColor.Equals(SystemColors.Control) And mMouseOver Then
             e.Graphics.FillRectangle(System.Drawing.Brushes.Silver, 1, 1, Me.Width - 2, Me.Height - 2)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), 1, 1, Me.Width - 2, Me.Height - 2)
+            Dim b As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(b, 1, 1, Me.Width - 2, Me.Height - 2)
+            b.Dispose()
         End If
         e.Graphics.DrawRectangle(Pens.Black, 0, 0, Me.Width - 1, Me.Height - 1)
 
         Dim p As New Pen(Me.mColor1)
         e.Graphics.DrawLine(p, 1, 1, Me.Width - 2, 1)
         e.Graphics.DrawLine(p, 1, 1, 1, Me.Height - 2)
+        p.Dispose()
 
         p = New Pen(Me.mColor2)
         ' The shadow row starts at x 0, over the frame's left pixel on that row.
         e.Graphics.DrawLine(p, 0, Me.Height - 2, Me.Width - 2, Me.Height - 2)
         e.Graphics.DrawLine(p, Me.Width - 2, 1, Me.Width - 2, Me.Height - 2)
+        p.Dispose()
 
         ' HasFocus lets a caller force the focus rectangle when the button is not focused.
         If Me.mHasFocus Or Me.Focused Then
@@ -117,6 +121,7 @@ Public Class WADODQuadButton2
         Else
             p = New Pen(SystemColors.InactiveBorder)
         End If
+        p.Dispose()
 
         If Me.Text Is Nothing = False Then
             Dim b As New SolidBrush(Me.ForeColor)

@@ -94,17 +94,21 @@ Public Class WADODQuadButtonBorderless
             ' drawn next cover them.
             e.Graphics.FillRectangle(System.Drawing.Brushes.Silver, 0, 0, Me.Width - 1, Me.Height - 1)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), 0, 0, Me.Width - 1, Me.Height - 1)
+            Dim b As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(b, 0, 0, Me.Width - 1, Me.Height - 1)
+            b.Dispose()
         End If
 
         Dim p As New Pen(Me.mColor1)
         e.Graphics.DrawLine(p, 0, 0, Me.Width - 1, 0)
         e.Graphics.DrawLine(p, 0, 0, 0, Me.Height - 1)
+        p.Dispose()
 
         p = New Pen(Me.mColor2)
         ' The shadow takes the last row and column, so the fill never shows there.
         e.Graphics.DrawLine(p, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
         e.Graphics.DrawLine(p, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
+        p.Dispose()
 
         ' HasFocus lets a caller show the focus rectangle without real focus.
         If Me.mHasFocus Or Me.Focused Then
@@ -115,6 +119,7 @@ Public Class WADODQuadButtonBorderless
         Else
             p = New Pen(SystemColors.InactiveBorder)
         End If
+        p.Dispose()
 
         If Me.Text Is Nothing = False Then
             Dim b As New SolidBrush(Me.ForeColor)

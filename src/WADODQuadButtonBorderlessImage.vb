@@ -93,16 +93,20 @@ Public Class WADODQuadButtonBorderlessImage
             ' The unfilled last row and column are covered by the shadow lines.
             e.Graphics.FillRectangle(System.Drawing.Brushes.Silver, 0, 0, Me.Width - 1, Me.Height - 1)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), 0, 0, Me.Width - 1, Me.Height - 1)
+            Dim b As New SolidBrush(Me.BackColor)
+            e.Graphics.FillRectangle(b, 0, 0, Me.Width - 1, Me.Height - 1)
+            b.Dispose()
         End If
 
         Dim p As New Pen(Me.mColor1)
         e.Graphics.DrawLine(p, 0, 0, Me.Width - 1, 0)
         e.Graphics.DrawLine(p, 0, 0, 0, Me.Height - 1)
+        p.Dispose()
 
         p = New Pen(Me.mColor2)
         e.Graphics.DrawLine(p, 0, Me.Height - 1, Me.Width - 1, Me.Height - 1)
         e.Graphics.DrawLine(p, Me.Width - 1, 0, Me.Width - 1, Me.Height - 1)
+        p.Dispose()
 
         ' HasFocus lets a caller force the focus rectangle.
         If Me.mHasFocus Or Me.Focused Then
@@ -113,6 +117,7 @@ Public Class WADODQuadButtonBorderlessImage
         Else
             p = New Pen(SystemColors.InactiveBorder)
         End If
+        p.Dispose()
 
         ' Drawn after the bevel and focus rectangle, so an image covers them where it
         ' overlaps. The text follows and lands on top. ImageAlign is ignored.
