@@ -182,7 +182,7 @@ Partial Public Class CtlColorField
         PSParameterSet.ctlTooltip.SetToolTip(Me, mPSParameter.ValueDescription(False))
     End Sub
 
-    Private Sub SetColor()
+    Private Sub SetColor(Optional ByVal iTyped As Boolean = False)
         If mInitializing = False Then
             ' The events wrap the write: listeners get PriorUpdate before setValue and PostUpdate
             ' after it.
@@ -206,7 +206,8 @@ Partial Public Class CtlColorField
         Else
             ctlPanel.BackColor = oColor.GetColor()
             mInitializing = True
-            ctlText.Text = oColor.ToColorTextString()
+            ' Text the user is typing stays as typed, so the caret and further keys are kept.
+            If Not iTyped Then ctlText.Text = oColor.ToColorTextString()
             mInitializing = False
         End If
         SetBCFont(ctlText, mPSParameter)
@@ -251,7 +252,7 @@ Partial Public Class CtlColorField
             ctlText.ForeColor = Drawing.Color.Red
         Else
             oColor = tColor
-            SetColor()
+            SetColor(True)
             ctlText.ForeColor = Drawing.Color.Black
         End If
     End Sub
@@ -320,7 +321,8 @@ Partial Public Class CtlColorField
             End If
 
             ' iStr must not be Nothing, or ToLower throws. Input that matches no check keeps the
-            ' default Color.Empty. Checks run in order, and a later match overwrites mColor.
+            ' default Color.Empty. Checks run in order, and a later match overwrites mColor; only
+            ' a known name is not read again as hex.
             If iStr.ToLower = "automatic" Or iStr = "-2" Then
                 mColor = System.Drawing.Color.Transparent
                 mAutomatic = True
@@ -344,7 +346,7 @@ Partial Public Class CtlColorField
             ' The match is unanchored and reads the first three hex pairs as hex. "(12,34,56)"
             ' gives R=18, G=52, B=86. "1234567" gives the same color, and the trailing digit is
             ' ignored.
-            If M.Success Then
+            If M.Success AndAlso Not mNamedColor Then
                 Dim R As Integer = Integer.Parse(M.Groups(1).Value, System.Globalization.NumberStyles.HexNumber)
                 Dim G As Integer = Integer.Parse(M.Groups(2).Value, System.Globalization.NumberStyles.HexNumber)
                 Dim B As Integer = Integer.Parse(M.Groups(3).Value, System.Globalization.NumberStyles.HexNumber)

@@ -128,6 +128,9 @@ Public Class EditingTests
             Retype(lField.ctlText, "nonsense")
             Assert.Equal("#0000FF", lBack.Value)
             Assert.Equal(Color.Red, lField.ctlText.ForeColor)
+            ' A colour name is kept as typed, even where it reads as three hex pairs on the way.
+            Retype(lField.ctlText, "DarkSeaGreen")
+            Assert.Equal("DarkSeaGreen", lBack.Value)
             AnswerDialog(Color.FromArgb(1, 2, 3), "OK")
             lField.btnMore.PerformClick()
             Pump()
