@@ -110,10 +110,10 @@ Public Class WADctlQSTextBox : Inherits com.sap.bi.et.common.BExControls.BExBCTe
     Private Sub SetTheDefaultValue()
         If oIndetermined Then
             oIndetermined = True
-            Me.Text = Me.oIndeterminedText
+            Me.Text = "%NV%"
         Else
             oIndetermined = True
-            Me.Text = Me.oIndeterminedText
+            Me.Text = "%NV%"
         End If
         SetValue(True)
         RaiseEvent PriorUpdate(Me, Me.Tag)

@@ -84,6 +84,12 @@ Public Class EditingTests
             Assert.Equal("300", CType(lEditor.EctlText, TextBox).Text)
             Assert.Same(WADPropertyGridColors.cFontNotSet, lEditor.EctlText.Font)
             Assert.Equal(WADPropertyGridColors.cFGColorNotSet, lEditor.EctlText.ForeColor)
+            ' A parameter whose default has no text goes back to not set too.
+            Dim lVariables As WADcParameterInstance = Param(lSet, "VARIABLES")
+            Dim lVarBox As TextBox = EditorOf(lTable, lVariables).EctlText
+            TypeText(lVarBox, "a")
+            Raise(lVarBox, "OnDoubleClick", EventArgs.Empty)
+            Assert.Equal("%NV%", lVariables.Value)
         Finally
             lForm.Close()
         End Try
