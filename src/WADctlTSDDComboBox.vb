@@ -133,7 +133,7 @@ Public Class WADctlTSDDComboBox
         If mLoading Then Exit Sub
         mLoading = True
 
-        MyBase.OnEnter(e)
+        MyBase.OnMouseEnter(e)
         If mInDropdown Then Exit Sub
         mInDropdown = True
         InitializeDTV()
@@ -162,8 +162,12 @@ Public Class WADctlTSDDComboBox
         Dim Initializing As Boolean = mInitializing
         mInitializing = True
         ' Read the DTV
-        Dim lDTV As WADKeyValueSet = WADF4HelpProvider.getDtv(iValue)
-        mInitializing = Initializing
+        Dim lDTV As WADKeyValueSet
+        Try
+            lDTV = WADF4HelpProvider.getDtv(iValue)
+        Finally
+            mInitializing = Initializing
+        End Try
         Initializing = mInitializing
         mInitializing = True
         SetDataSource(lDTV, False)
@@ -420,7 +424,7 @@ Public Class WADctlTSDDComboBox
             Dim Found As Boolean = IsKey(KeyText)
             If Not Found Then Me.ForeColor = cFGColorWarning
         End If
-        Focus()
+        If Not mInitializing Then Focus()
     End Sub
 
     Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)

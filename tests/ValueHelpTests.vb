@@ -283,8 +283,13 @@ Public Class ValueHelpTests
             Pump()
             Assert.Equal("A note.", lExplanation.Text)
             ' Hovering a field's drop-down loads its value help (TSDDGotFocus) without focusing it.
-            Raise(FindAll(Of WADctlParameterField)(lTable)(0).EctlTSDD, "OnMouseEnter", EventArgs.Empty)
+            Dim lCombo As WADctlTSDDComboBox = FindAll(Of WADctlParameterField)(lTable)(0).EctlTSDD
+            Dim lSeen As New List(Of String)
+            AddHandler lCombo.MouseEnter, Sub() lSeen.Add("MouseEnter")
+            AddHandler lCombo.Enter, Sub() lSeen.Add("Enter")
+            Raise(lCombo, "OnMouseEnter", EventArgs.Empty)
             Assert.Equal("Side of the box.", lExplanation.Text)
+            Assert.Equal({"MouseEnter"}, lSeen.ToArray())
         Finally
             UseDefinitions()
             If lForm IsNot Nothing Then CloseAll(lForm)
