@@ -66,9 +66,12 @@ Public Class WADctlTSDDListBox
 
     Public Sub InitializeDTV()
         mActualizingRightNow = True
-        Me.InitializeDTV(CType(Me.Tag, WADcParameterInstance))
-        mDTVInitialized = True
-        mActualizingRightNow = False
+        Try
+            Me.InitializeDTV(CType(Me.Tag, WADcParameterInstance))
+            mDTVInitialized = True
+        Finally
+            mActualizingRightNow = False
+        End Try
     End Sub
     Public Sub InitializeDTV(ByVal iValue As WADcParameterInstance)
         ' A volatile parameter reloads its list on every call. mPSParameter is only assigned at
@@ -78,8 +81,11 @@ Public Class WADctlTSDDListBox
         Dim lDTV As WADKeyValueSet
         Dim b As Boolean = mInitializing
         mInitializing = True
-        lDTV = WADF4HelpProvider.getDtv(iValue)
-        mInitializing = b
+        Try
+            lDTV = WADF4HelpProvider.getDtv(iValue)
+        Finally
+            mInitializing = b
+        End Try
         Me.BeginUpdate()
         b = mInitializing
         mInitializing = True
@@ -415,13 +421,14 @@ Public Class WADctlTSDDListBox
     Protected Overrides Sub OnCreateControl()
         ' The whole of creation counts as initialization, so reapplying the saved index is not
         ' recorded as an edit.
+        Dim b As Boolean = mInitializing
         mInitializing = True
         MyBase.OnCreateControl()
         If mSafeInitialIndex <> -1 Then
             Me.SelectedIndex = mSafeInitialIndex
             SetValue()
         End If
-        mInitializing = False
+        mInitializing = b
     End Sub
     ''' <summary>
     ''' Unbinding first makes InitializeDTV fetch and bind a fresh list.
