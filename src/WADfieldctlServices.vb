@@ -467,6 +467,8 @@ Friend Class WADfieldctlServices
                     'not implemented
 
                 Case WADcMDParam.ENUMTypeName.VHDropDown
+                    ' Made once: after the value help the drop-down is refreshed, not made again.
+                    If E.EctlTSDD IsNot Nothing Then Exit Select
                     E.EctlTSDD = New WADctlTSDDComboBox(E.mPSParameter, E.EctlPanel)
                     AddHandler E.EctlTSDD.PriorUpdate, AddressOf E.EchoPriorUpdate2
                     AddHandler E.EctlTSDD.PostUpdate, AddressOf E.EchoPostUpdate2
