@@ -105,7 +105,7 @@ Partial Public Class CtlColorField
 
     Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
         Get
-            Return True
+            Return False
         End Get
     End Property
 

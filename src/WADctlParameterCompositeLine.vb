@@ -121,7 +121,7 @@ Public Class WADctlParameterCompositeLine
 	''' <remarks>result always true as the component shall use all space available. I.e. shrink first</remarks>
 	Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
 		Get
-			Return True
+			Return False
 		End Get
 	End Property
 

@@ -163,7 +163,7 @@ Public Class WADctlParameterField
 
     Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
         Get
-            Return True
+            Return False
         End Get
     End Property
 

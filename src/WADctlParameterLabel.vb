@@ -111,7 +111,7 @@ Public Class WADctlParameterLabel
     End Property
     Public ReadOnly Property CanYShrink As Boolean Implements IWADParameterUC.CanYShrink
         Get
-            Return True
+            Return False
         End Get
     End Property
 

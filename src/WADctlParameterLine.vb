@@ -189,7 +189,7 @@ Partial Public Class WADctlParameterLine
     End Property
     Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
         Get
-            Return True
+            Return False
         End Get
     End Property
     Public Sub ForceReSize(ByVal iWidth As Integer, ByVal iheight As Integer) Implements IWADParameterUC.ForceReSize

@@ -97,7 +97,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
     End Property
     ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
         Get
-            Return True
+            Return False
         End Get
     End Property
     Sub ForceReSize(ByVal iWidth As Int32, iheight As Int32) Implements IWADParameterUC.ForceReSize
