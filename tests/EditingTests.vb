@@ -84,6 +84,12 @@ Public Class EditingTests
             Assert.Equal("300", CType(lEditor.EctlText, TextBox).Text)
             Assert.Same(WADPropertyGridColors.cFontNotSet, lEditor.EctlText.Font)
             Assert.Equal(WADPropertyGridColors.cFGColorNotSet, lEditor.EctlText.ForeColor)
+            ' A parameter whose default has no text goes back to not set too.
+            Dim lVariables As WADcParameterInstance = Param(lSet, "VARIABLES")
+            Dim lVarBox As TextBox = EditorOf(lTable, lVariables).EctlText
+            TypeText(lVarBox, "a")
+            Raise(lVarBox, "OnDoubleClick", EventArgs.Empty)
+            Assert.Equal("%NV%", lVariables.Value)
         Finally
             lForm.Close()
         End Try
@@ -128,6 +134,9 @@ Public Class EditingTests
             Retype(lField.ctlText, "nonsense")
             Assert.Equal("#0000FF", lBack.Value)
             Assert.Equal(Color.Red, lField.ctlText.ForeColor)
+            ' A colour name is kept as typed, even where it reads as three hex pairs on the way.
+            Retype(lField.ctlText, "DarkSeaGreen")
+            Assert.Equal("DarkSeaGreen", lBack.Value)
             AnswerDialog(Color.FromArgb(1, 2, 3), "OK")
             lField.btnMore.PerformClick()
             Pump()
