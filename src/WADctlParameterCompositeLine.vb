@@ -118,7 +118,7 @@ Public Class WADctlParameterCompositeLine
 	End Property
 
 	''' <summary>provide information illiciting the height of this component is to be shrunk if necessary</summary>
-	''' <remarks>result always true as the component shall use all space available. I.e. shrink first</remarks>
+	''' <remarks>result always false as the height of this component is fixed</remarks>
 	Public ReadOnly Property CanYShrink() As Boolean Implements IWADParameterUC.CanYShrink
 		Get
 			Return False
