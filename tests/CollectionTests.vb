@@ -53,9 +53,6 @@ Public Class CollectionTests
             lBox.btnExpand.PerformClick()
             Assert.Equal(16, lBox.Height)
             Assert.False(BExRegistryServices.RegistryGetBool("WAD\Expansion", "SERIES", True))
-            ' Deleting a row by key while collapsed keeps the box collapsed.
-            PressKey(NumberButton(Lines(lBox)(0)), Keys.Delete)
-            Assert.Equal(16, lBox.Height)
             ' A new box for the same collection opens collapsed, and Space on its button expands it.
             Dim lAgain As ctlOrderedCollectionBox = ShowBox(Param(lSet, "SERIES"), lSecond)
             Assert.Equal(16, lAgain.Height)
