@@ -38,7 +38,7 @@ Partial Public Class CtlColorField
         Me.Left = iX
         MyBase.Width = iWidth
         ' SetNode resets the height to 16 right after, so iHeight has no lasting effect.
-        MyBase.Height = iHeight + 0
+        MyBase.Height = iHeight
         SetNode(iParam)
         mInitializing = False
     End Sub

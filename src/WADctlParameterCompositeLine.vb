@@ -27,7 +27,7 @@ Public Class WADctlParameterCompositeLine
 		Me.Left = iX
 		Me.Width = iWidth
 		' MyBase.Height is written here because the Height property of this class is fixed at 16.
-		MyBase.Height = iHeight + 0
+		MyBase.Height = iHeight
 		Me.mFirstColWidthRec = iFirstColWidth
 
 		' This runs after Width is set because the column positions and widths are derived from
@@ -79,7 +79,7 @@ Public Class WADctlParameterCompositeLine
 
 	Friend ReadOnly Property UC As System.Windows.Forms.Control Implements IWADParameterUC.UC
 		Get
-			Return CType(Me, System.Windows.Forms.Control)
+			Return Me
 		End Get
 	End Property
 
@@ -180,7 +180,7 @@ Public Class WADctlParameterCompositeLine
 		' 264 wide with 3 columns gives width 89 at x = 0, 88 and 176.
 		x = mXP + (mColWidth - 1) * iCount
 
-		uc = WADctlPropertiesTable.AddControl(CType(Me, Control), x, y, w, mFirstColWidthRec, nd, iLevel, True, True, False)
+		uc = WADctlPropertiesTable.AddControl(Me, x, y, w, mFirstColWidthRec, nd, iLevel, True, True, False)
 
 		AddHandler uc.PriorUpdate, AddressOf EchoPriorUpdate
 		AddHandler uc.PostUpdate, AddressOf EchoPostUpdate

@@ -446,7 +446,7 @@ Public Class WADctlParameterCompositeVerticalBox
             If TypeOf lkz Is IWADParameterUC Then
                 Dim luc As IWADParameterUC = CType(lkz, IWADParameterUC)
                 If TypeOf luc Is CtlCollectionLine Then
-                    CType(luc, CtlCollectionLine).SetNumber(CInt(pnlPanelContent.Controls.Count - lLineno).ToString, iRefreshing)
+                    CType(luc, CtlCollectionLine).SetNumber((pnlPanelContent.Controls.Count - lLineno).ToString, iRefreshing)
                 End If
                 mYP += luc.UC.Height
                 lLineno += 1

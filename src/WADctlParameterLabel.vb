@@ -75,7 +75,7 @@ Public Class WADctlParameterLabel
 
     Friend ReadOnly Property UC() As Control Implements IWADParameterUC.UC
         Get
-            UC = CType(Me, Control)
+            Return Me
         End Get
     End Property
 

@@ -92,7 +92,7 @@ Partial Public Class WADctlParameterLine
 
         Me.Top = iY : Me.Left = iX
         ' The height passed in does not last, because SetNode forces it to 16.
-        MyBase.Width = iWidth : MyBase.Height = iHeight + 0
+        MyBase.Width = iWidth : MyBase.Height = iHeight
         Me.mFirstColWidthRec = iFirstColWidth
         mVHSubDialog = iAsSubDialog
 

@@ -45,7 +45,7 @@ Public Class WADdlgExtendedHost
 		Me.Top = iY
 		Me.Left = iX
 		MyBase.Width = iWidth
-		MyBase.Height = iHeight + 0
+		MyBase.Height = iHeight
 		mFirstColWidthRec = iFirstColWidth
 
 		SetNode(iParam)

@@ -33,7 +33,7 @@ Public Class WADdlgParameterPopup
         MyBase.Width = iWidth
         ' MyBase is needed because this class's own Height always reports 16 and rejects other
         ' values.
-        MyBase.Height = iHeight + 0
+        MyBase.Height = iHeight
         mFirstColWidthRec = iFirstColWidth
         SetNode(iParam, False)
     End Sub
@@ -65,10 +65,10 @@ Public Class WADdlgParameterPopup
     ''' Control and eTag a WADcParameterInstance, or DirectCast throws.
     ''' </summary>
     Private Sub EchoPriorUpdate2(ByVal e As Object, ByVal eTag As Object) 'one evennt type! hide event attributes except sender
-        RaiseEvent PriorUpdate(Me, New IPUCUpdateChangeEventArgs(CType(Me, IWADParameterUC), DirectCast(e, System.Windows.Forms.Control), DirectCast(eTag, com.sap.bi.et.wad.WADServices.WADcParameterInstance)))
+        RaiseEvent PriorUpdate(Me, New IPUCUpdateChangeEventArgs(Me, DirectCast(e, System.Windows.Forms.Control), DirectCast(eTag, com.sap.bi.et.wad.WADServices.WADcParameterInstance)))
     End Sub
     Private Sub EchoPostUpdate2(ByVal e As Object, ByVal eTag As Object)  'one evennt type! hide event attributes except sender
-        RaiseEvent PostUpdate(Me, New IPUCUpdateChangeEventArgs(CType(Me, IWADParameterUC), DirectCast(e, System.Windows.Forms.Control), DirectCast(eTag, com.sap.bi.et.wad.WADServices.WADcParameterInstance)))
+        RaiseEvent PostUpdate(Me, New IPUCUpdateChangeEventArgs(Me, DirectCast(e, System.Windows.Forms.Control), DirectCast(eTag, com.sap.bi.et.wad.WADServices.WADcParameterInstance)))
     End Sub
 
     Friend ReadOnly Property UC() As System.Windows.Forms.Control Implements IWADParameterUC.UC

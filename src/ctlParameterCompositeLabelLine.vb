@@ -19,7 +19,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
             ' Integer division plus one: a Width of 264 over 3 columns gives 88 + 1 = 89. This
             ' throws DivideByZeroException while mColumns is 0, so read it only after SetNode has
             ' counted at least one column. The setter ignores its value.
-            Return CType((width \ mColumns) + 1, Int32)
+            Return (width \ mColumns) + 1
         End Get
         Set(ByVal Value As Int32)
         End Set
@@ -29,7 +29,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
         Top = iY
         Left = iX
         Width = iWidth
-        MyBase.Height = iheight  + 0
+        MyBase.Height = iHeight
         mFirstColWidthRec = iFirstColWidth
         setNode(iParam)
     end sub
