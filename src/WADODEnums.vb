@@ -112,7 +112,7 @@ Public Class WADODQuadIconButton
 
 			End If
 		Else
-			e.Graphics.DrawImage(Image, 0, 0, CInt(Math.Round(Image.Width / 1)), CInt(Math.Round(Image.Height / 1)))
+			e.Graphics.DrawImage(Image, 0, 0, Image.Width, Image.Height)
 
 		End If
 
@@ -124,9 +124,6 @@ Public Class WADODQuadIconButton
 			myPen = New Pen(Color.Black, 1)
 			myPen.DashStyle = Drawing2D.DashStyle.Dot
 			e.Graphics.DrawRectangle(myPen, 2, 2, Width - 5, Height - 5)
-			myPen.Dispose()
-		Else
-			myPen = New Pen(SystemColors.InactiveBorder)
 			myPen.Dispose()
 
 		End If
@@ -299,9 +296,6 @@ Public Class WADODQuadButtonIcon2
 			myPen = New Pen(Color.Black, 1)
 			myPen.DashStyle = Drawing2D.DashStyle.Dot
 			e.Graphics.DrawRectangle(myPen, 2, 2, Width - 5, Height - 5)
-			myPen.Dispose()
-		Else
-			myPen = New Pen(SystemColors.InactiveBorder)
 			myPen.Dispose()
 
 		End If

@@ -123,7 +123,6 @@ Public Class WADODKlammer
             ' 60) to (0, 0).
             Case EnumDrawingType.Ellipse
                 Dim b As New SolidBrush(Me.Color2)
-                Dim rad As Integer = Me.Width \ 3
                 e.Graphics.FillPie(b, 0, 0 - Me.Height, 2 * Me.Width, 2 * Me.Height, 90.0F, 90.0F)
                 b.Dispose()
             ' A quarter circle of radius Width/3, centred at (Width, Height - Width/3), rounds
@@ -136,7 +135,7 @@ Public Class WADODKlammer
                 ' Half of the pie box lies right of the control and is clipped. The \ operator
                 ' truncates while CInt rounds, so when Width is not a multiple of 3 the pie
                 ' and polygon edges can sit a pixel apart.
-                e.Graphics.FillPie(b, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.FillPie(b, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
@@ -146,17 +145,14 @@ Public Class WADODKlammer
             ' top.
             Case EnumDrawingType.Image
 
-                Dim b As New SolidBrush(Me.Color2)
-                b.Dispose()
-
                 e.Graphics.DrawImage(smImgTop, _
-                                     New Rectangle(0, 0, CType(Math.Round(Me.smImgTop.Width / 1), Integer), Me.Height), _
-                                     New Rectangle(0, 0, CType(Math.Round(Me.smImgTop.Width / 1), Integer), 1), _
+                                     New Rectangle(0, 0, smImgTop.Width, Me.Height), _
+                                     New Rectangle(0, 0, smImgTop.Width, 1), _
                                      GraphicsUnit.Pixel)
 
                 e.Graphics.DrawImage(smImgBottom, _
-                                     New Rectangle(0, CType((Me.Height - Me.smImgBottom.Height / 1), Integer), _
-                                               CType(Me.smImgBottom.Width / 1, Integer), CType(Me.smImgBottom.Height / 1, Integer)))
+                                     New Rectangle(0, Me.Height - smImgBottom.Height, _
+                                               smImgBottom.Width, smImgBottom.Height))
 
 
             ' Same fill as DiagCirc, then the arc and diagonal are outlined in Color1 after
@@ -164,24 +160,24 @@ Public Class WADODKlammer
             Case EnumDrawingType.DiagCirc2
                 Dim b As New SolidBrush(Me.Color2)
                 Dim rad As Integer = Me.Width \ 3
-                e.Graphics.FillPie(b, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.FillPie(b, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
                 b.Dispose()
 
                 Dim p As New Pen(Me.Color1)
-                e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.DrawArc(p, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
-                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3, Me.Height - Me.Width \ 3)
                 p.Dispose()
 
             ' Outline only, so the panel background shows where the other modes fill.
             Case EnumDrawingType.DiagCircLine
                 Dim p As New Pen(Me.Color1)
-                e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.DrawArc(p, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
-                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3, Me.Height - Me.Width \ 3)
                 p.Dispose()
 
 

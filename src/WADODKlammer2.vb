@@ -82,7 +82,6 @@ Public Class WADODKlammer2
 
             Case EnumDrawingType.Ellipse
                 Dim b As New SolidBrush(Me.mColor2)
-                Dim rad As Integer = Me.Width \ 3
                 ' The ellipse box is twice the control size and centred on the top-right
                 ' corner. For 30 x 60 the wedge curves from (30, 60) to (0, 0).
                 e.Graphics.FillPie(b, 0, 0 - Me.Height, 2 * Me.Width, 2 * Me.Height, 90.0F, 90.0F)
@@ -91,7 +90,6 @@ Public Class WADODKlammer2
             ' straight top and right edges get no line.
             Case EnumDrawingType.Ellipse2
                 Dim b As New SolidBrush(Me.mColor2)
-                Dim rad As Integer = Me.Width \ 3
                 e.Graphics.FillPie(b, 0, 0 - Me.Height, 2 * Me.Width, 2 * Me.Height, 90.0F, 90.0F)
                 b.Dispose()
 
@@ -104,7 +102,7 @@ Public Class WADODKlammer2
                 Dim rad As Integer = Me.Width \ 3
                 ' Circle centre is (Width, Height - Width/3) with radius Width/3. For 30 x 90
                 ' the pie box is (20, 70, 20, 20) and its left half is clipped.
-                e.Graphics.FillPie(b, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.FillPie(b, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
@@ -115,24 +113,24 @@ Public Class WADODKlammer2
             Case EnumDrawingType.DiagCirc2
                 Dim b As New SolidBrush(Me.mColor2)
                 Dim rad As Integer = Me.Width \ 3
-                e.Graphics.FillPie(b, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.FillPie(b, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
                 e.Graphics.FillPolygon(b, New PointF() {New PointF(0, 0), New PointF(Me.Width, 0), _
                         New PointF(Me.Width, Me.Height - rad), New PointF(Me.Width - rad, Me.Height - rad)})
                 b.Dispose()
 
                 Dim p As New Pen(Me.mColor1)
-                e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.DrawArc(p, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
-                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3, Me.Height - Me.Width \ 3)
                 p.Dispose()
 
             ' Outline only; the background shows through.
             Case EnumDrawingType.DiagCircLine
                 Dim p As New Pen(Me.mColor1)
-                e.Graphics.DrawArc(p, Me.Width * 2 \ 3S, CInt(Me.Height - 2 * Me.Width / 3), _
+                e.Graphics.DrawArc(p, Me.Width * 2 \ 3, CInt(Me.Height - 2 * Me.Width / 3), _
                                             CInt(2 * Me.Width / 3), CInt(2 * Me.Width / 3), 90.0F, 90.0F)
-                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3S, Me.Height - Me.Width \ 3)
+                e.Graphics.DrawLine(p, 0, 0, Me.Width * 2 \ 3, Me.Height - Me.Width \ 3)
                 p.Dispose()
 
         End Select

@@ -92,10 +92,8 @@ Public Class WADODQuadButton
             ' For Width 20 the dots span x 2 to 17, inside the shadow column at 18 and the
             ' frame at 19.
             e.Graphics.DrawRectangle(p, 2, 2, Me.Width - 5, Me.Height - 5)
-        Else
-            p = New Pen(SystemColors.InactiveBorder)
+            p.Dispose()
         End If
-        p.Dispose()
 
         ' Text starts at (2, -1) whatever TextAlign says, and is not wrapped.
         If Me.Text Is Nothing = False Then

@@ -118,10 +118,8 @@ Public Class WADODQuadButton2
             p.DashStyle = Drawing.Drawing2D.DashStyle.Dot
             ' For Width 20 the dots span x 2 to 17, inside the shadow at 18 and frame at 19.
             e.Graphics.DrawRectangle(p, 2, 2, Me.Width - 5, Me.Height - 5)
-        Else
-            p = New Pen(SystemColors.InactiveBorder)
+            p.Dispose()
         End If
-        p.Dispose()
 
         If Me.Text Is Nothing = False Then
             Dim b As New SolidBrush(Me.ForeColor)

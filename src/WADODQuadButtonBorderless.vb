@@ -116,10 +116,8 @@ Public Class WADODQuadButtonBorderless
             p.DashStyle = Drawing.Drawing2D.DashStyle.Dot
             ' For Width 20 the dots span x 1 to 18, just inside the shadow column at 19.
             e.Graphics.DrawRectangle(p, 1, 1, Me.Width - 3, Me.Height - 3)
-        Else
-            p = New Pen(SystemColors.InactiveBorder)
+            p.Dispose()
         End If
-        p.Dispose()
 
         If Me.Text Is Nothing = False Then
             Dim b As New SolidBrush(Me.ForeColor)

@@ -114,10 +114,8 @@ Public Class WADODQuadButtonBorderlessImage
             p.DashStyle = Drawing.Drawing2D.DashStyle.Dot
             ' For Width 20 the dots span x 1 to 18.
             e.Graphics.DrawRectangle(p, 1, 1, Me.Width - 3, Me.Height - 3)
-        Else
-            p = New Pen(SystemColors.InactiveBorder)
+            p.Dispose()
         End If
-        p.Dispose()
 
         ' Drawn after the bevel and focus rectangle, so an image covers them where it
         ' overlaps. The text follows and lands on top. ImageAlign is ignored.
