@@ -227,8 +227,7 @@ Partial Public Class CtlColorField
             PSParameterSet.cColorDialog1.Color = oColor.GetColor()
         End If
 
-        Dim tColorDialog As ColorDialog = PSParameterSet.cColorDialog1
-        If WADDialogStarter.ShowDialog(tColorDialog, Nothing, Nothing, True) = DialogResult.OK Then
+        If WADDialogStarter.ShowDialog(PSParameterSet.cColorDialog1, Nothing, Nothing, True) = DialogResult.OK Then
             ' This already runs SetColor with the old oColor, so one pick produces two update
             ' rounds, the second with the picked color.
             Me.Indetermined = False
@@ -315,7 +314,6 @@ Partial Public Class CtlColorField
 
         Public Sub New(ByVal iStr As String)
             If iStr = "%NV%" Then
-                Dim tColor As Color = System.Drawing.Color.Empty
                 mNamedColor = False
                 mColor = System.Drawing.Color.Empty
             End If
@@ -351,9 +349,8 @@ Partial Public Class CtlColorField
                 Dim G As Integer = Integer.Parse(M.Groups(2).Value, System.Globalization.NumberStyles.HexNumber)
                 Dim B As Integer = Integer.Parse(M.Groups(3).Value, System.Globalization.NumberStyles.HexNumber)
                 If (R <= 255 And G <= 255 And B <= 255) Then
-                    Dim tColor As Color = System.Drawing.Color.FromArgb(R, G, B)
                     mHexNumber = True
-                    mColor = tColor
+                    mColor = System.Drawing.Color.FromArgb(R, G, B)
                 End If
             End If
         End Sub

@@ -274,19 +274,11 @@ Public Class WADctlParameterCompositeLine
 
 		' ----------------- only first row (actual proxy has some controls (label, button) ----
 		Dim mCtrl1 As IWADParameterUC
-		Dim w As Integer
-		Dim x As Integer
-		Dim y As Integer
 
 		For Each ctl In Me.Controls
 			If TypeOf ctl Is IWADParameterUC Then    ' this is for the iteration below hard to read...
 				mCtrl1 = CType(ctl, IWADParameterUC)
-				' ---------Set result pointers -------
-				y = mYP
-				w = mColWidth
-				x = mXP + (mColWidth - 1) * j
-
-				mCtrl1.UC.Left = x
+				mCtrl1.UC.Left = mXP + (mColWidth - 1) * j
 
 				' Only the slot at the highest index gets the leftover pixels, so the row ends
 				' exactly at the right edge. For example, 100 wide with 3 columns gives width 34,
@@ -320,7 +312,6 @@ Public Class WADctlParameterCompositeLine
 	End Sub
 	Friend Sub DetachNode() Implements IWADParameterUC.DetachNode
 		Try
-			mPSParameter = Nothing
 			mPSParameter = Nothing
 		Catch ex As Exception
 			com.sap.bi.et.common.appl.Log.Debug.Exception(ex, Nothing)

@@ -105,16 +105,11 @@ Public Class WADctlQSTextBox : Inherits com.sap.bi.et.common.BExControls.BExBCTe
         SetTheDefaultValue()
     End Sub
     ''' <summary>
-    ''' Both branches end unset. Listeners are notified around the write to the tag node.
+    ''' The value ends unset. Listeners are notified around the write to the tag node.
     ''' </summary>
     Private Sub SetTheDefaultValue()
-        If oIndetermined Then
-            oIndetermined = True
-            Me.Text = "%NV%"
-        Else
-            oIndetermined = True
-            Me.Text = "%NV%"
-        End If
+        oIndetermined = True
+        Me.Text = "%NV%"
         SetValue(True)
         RaiseEvent PriorUpdate(Me, Me.Tag)
         PSParameterSet.SetTagNode(Me, Me.Text, oIndetermined)

@@ -258,7 +258,7 @@ Public Class WADdlgExtendedHost
 	' must done because MS cannt handle propery control resizing, may be later
 	Private Sub Control_resized(ByVal e As Object, ByVal u As System.EventArgs) Handles MyBase.Resize
 		Dim nCtrlPrio As Control
-		Dim mCount As Integer = 0
+		Dim lIndex As Integer = 0
 
 		' Only child editors are repositioned. Controls holds them last added first, so the first
 		' one found takes the rightmost slot. The label and the button are skipped and do not
@@ -266,13 +266,9 @@ Public Class WADdlgExtendedHost
 		For Each nCtrlPrio In MyBase.Controls
 			If TypeOf nCtrlPrio Is IWADParameterUC Then
 				Dim wadCtrlPrio As IWADParameterUC = CType(nCtrlPrio, IWADParameterUC)
-				Dim mY, mX, mW As Integer
-				mY = mYP
-				mW = mColWidth
-				mX = mXP + mColWidth * (mColumns - 1 - mCount)
-				wadCtrlPrio.UC.Left = mX
+				wadCtrlPrio.UC.Left = mXP + mColWidth * (mColumns - 1 - lIndex)
 				wadCtrlPrio.UC.Width = mColWidth
-				mCount += 1
+				lIndex += 1
 			End If
 		Next
 	End Sub

@@ -131,7 +131,6 @@ Public Class WADdlgParameterPopup
         mXP = 0
         mYP = 0
 
-        Dim vName As String = ""
         Me.Text = com.sap.bi.et.wad.wadconst.WADR3Text.WADText("939", "Edit Parameter")
         txtTopName.Text = com.sap.bi.et.wad.wadconst.WADR3Text.WADText("940", "Edit the Parameter '&1'", iNode.LabelText)
         ' The parameter set is loaded between the two SetRefresh calls, so keep them paired around
@@ -142,27 +141,21 @@ Public Class WADdlgParameterPopup
     End Sub
 
     Private Sub Control_resized(ByVal e As Object, ByVal u As System.EventArgs) Handles Me.Resize
-        If True Then
-            Dim i As Integer = 0
-            Dim thisControl As System.Windows.Forms.Control
-            For Each thisControl In Me.Controls
-                If TypeOf thisControl Is IWADParameterUC Then
-                    Dim myUC As IWADParameterUC = CType(thisControl, IWADParameterUC)
+        Dim i As Integer = 0
+        Dim thisControl As System.Windows.Forms.Control
+        For Each thisControl In Me.Controls
+            If TypeOf thisControl Is IWADParameterUC Then
+                Dim myUC As IWADParameterUC = CType(thisControl, IWADParameterUC)
 
-                    Dim cheight As Integer = mYP
-                    Dim wid0 As Integer = mColWidth
+                ' Only direct children that implement IWADParameterUC are counted. They are
+                ' placed left to right, so with a column width of 682 the third one gets Left
+                ' = 1364.
+                myUC.UC.Left = mXP + mColWidth * i
+                myUC.UC.Width = mColWidth
+                i += 1
+            End If
 
-                    ' Only direct children that implement IWADParameterUC are counted. They are
-                    ' placed left to right, so with a column width of 682 the third one gets Left
-                    ' = 1364.
-                    Dim lleft As Integer = mXP + mColWidth * i
-                    myUC.UC.Left = lleft
-                    myUC.UC.Width = mColWidth
-                    i += 1
-                End If
-
-            Next
-        End If
+        Next
     End Sub
     Friend Sub RefreshControl() Implements IWADParameterUC.RefreshControl
         Dim thisControl As System.Windows.Forms.Control

@@ -679,7 +679,7 @@ Public Class ctlOrderedCollectionBox
                 pnlLeftClipper.Top = btnMoveRowUp.Top
                 pnlLeftClipper.Height = Math.Max(Me.Height - pnlLeftClipper.Top, 3)
             End If
-            If True Then pnlLeftClipper.Height = Math.Max(Me.Height - pnlLeftClipper.Top - 0, 3)
+            pnlLeftClipper.Height = Math.Max(Me.Height - pnlLeftClipper.Top, 3)
 
         End If
     End Sub
@@ -734,7 +734,6 @@ Public Class ctlOrderedCollectionBox
                     ' the lines for the later entries.
                     Dim newpos As Integer = pnlPanelContent.Controls.Count - mLabelLineOffset - counterPS
                     pnlPanelContent.Controls.SetChildIndex(ctl, newpos)
-                    MyZ -= 0
                 Else
                     Log.Debug.Fail("Mismatch", "")
                     Log.Push("Mismatch in order " & foundIndex.ToString() & "-" & counterPS.ToString)

@@ -216,9 +216,6 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
         ' index of the last column. For example, 5 controls give index 2 for three columns.
         Dim lIndex As Int32 = Me.Controls.Count - 3
         Dim c As IWADParameterUC
-        Dim lYP As Int32
-        Dim lColWidth As Int32
-        Dim lXP As Int32
         Dim lExtraWidth As Int32 ' for the last columns we may add extra width as all columns should use the full width
         ' The index counts down, so the first column control met in Controls order goes in the
         ' rightmost slot and gets the extra width.
@@ -226,10 +223,7 @@ Partial Friend Class ctlParameterCompositeLabelLine : Inherits UserControl : Imp
             If TypeOf lUC Is IWADParameterUC Then
                 c = CType(lUC, IWADParameterUC)
                 ' c can't be null as we have built the object before !!!!
-                lYP = mYP
-                lColWidth = mColWidth
-                lXP = mXP + ((mColWidth - 1) * (lIndex))
-                c.UC.Left = lXP
+                c.UC.Left = mXP + ((mColWidth - 1) * (lIndex))
                 If lIndex = (Me.Controls.Count - 3) Then 'only for the last column!
                     ' This makes the last column end exactly at Width: its left edge is (mColWidth
                     ' - 1) * (n - 1) and its width is Width minus that. With a Width of 264 and 3
