@@ -202,8 +202,8 @@ Public Class WADctlParameterCompositeLine
 		Dim nd As WADcParameterInstance
 		Dim ncols As ArrayList
 		Dim addedCount As Integer
-		Dim mALtTexts As String = ""
-		Dim mAltText As String
+		Dim lAltTexts As String = ""
+		Dim lAltText As String
 
 		' ---------Set result pointers -------
 		If iNode Is Nothing Then Exit Sub
@@ -219,12 +219,12 @@ Public Class WADctlParameterCompositeLine
 		For Each nd In ncols
 			' The first pass is a dry run. Nothing is created; it only counts the visible children
 			' and builds the summary text.
-			addedCount = Me.AddColumn(nd, mCount, True, mAltText, 1)
+			addedCount = Me.AddColumn(nd, mCount, True, lAltText, 1)
 			If addedCount > 0 Then
-				If mALtTexts <> String.Empty Then
-					mALtTexts &= ";"
+				If lAltTexts <> String.Empty Then
+					lAltTexts &= ";"
 				End If
-				mALtTexts &= mAltText
+				lAltTexts &= lAltText
 			End If
 			mCount += addedCount
 		Next
@@ -240,7 +240,7 @@ Public Class WADctlParameterCompositeLine
 		End If
 
 		If mColumns > PSParameterSet.cCompositeMaxColsCompact Then
-			SetNodeAlternative(iNode, mCount, mALtTexts)
+			SetNodeAlternative(iNode, mCount, lAltTexts)
 			Exit Sub
 		End If
 		' Counting restarts so the real pass places columns from slot 0. Hidden children return 0
@@ -248,7 +248,7 @@ Public Class WADctlParameterCompositeLine
 		mCount = 0
 		If ncols Is Nothing Then Exit Sub
 		For Each nd In ncols
-			mCount += Me.AddColumn(nd, mCount, False, mAltText, 1)
+			mCount += Me.AddColumn(nd, mCount, False, lAltText, 1)
 		Next
 
 		btnMore.AccessibleName = wadconst.WADR3Text.WADText("938", "Open custom dialog") '   "Open custom dialog"

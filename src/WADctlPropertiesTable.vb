@@ -49,7 +49,7 @@ Public Class WADctlPropertiesTable
     ''' <summary>
     ''' Shared by every instance, so a fill in any table restarts the numbering for all of them.
     ''' </summary>
-    Private Shared mTabIndex As Integer = 50000
+    Private Shared mTabIndex As Integer = cInitialTabIndex
 
 
     ''' <summary>

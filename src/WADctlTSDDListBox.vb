@@ -40,10 +40,10 @@ Public Class WADctlTSDDListBox
             mDTVInitialized = False
             Me.BeginUpdate()
             ' Binding the new list must not count as a user change.
-            Dim flag As Boolean = mInitializing
+            Dim b As Boolean = mInitializing
             mInitializing = True
             Me.DataSource = GetDefaultTrivialDTV(value)
-            mInitializing = flag
+            mInitializing = b
             Me.EndUpdate()
         End Set
     End Property

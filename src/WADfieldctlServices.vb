@@ -431,7 +431,7 @@ Friend Class WADfieldctlServices
                     E.EctlText.Visible = False
                     ' The colour field is placed 3 pixels in, 5 narrower than the panel and 16
                     ' high. Anchoring left and right lets it stretch with the panel.
-                    E.EctlColField = New CtlColorField(E.mPSParameter, 3, 0, E.EctlPanel.Width - 5, 16, -1)
+                    E.EctlColField = New CtlColorField(E.mPSParameter, cColorFieldIndent, 0, E.EctlPanel.Width - 5, 16, -1)
                     E.EctlColField.ctlText.AccessibleName = cStringParameter & " " & E.mPSParameter.LabelText & ". " & cStringColor
                     PSParameterSet.ctlTooltip.SetToolTip(E.EctlColField.btnMore, cStringColor)
                     ' The colour field raises events with change arguments, so the

@@ -396,14 +396,14 @@ Public Class ctlOrderedCollectionBox
                     mExpandedHeight = 48
                 End If
             End If
-            mExpandedHeight += 2
+            mExpandedHeight += cExtraSpaceAfterGroup
 
         End If
         ' A collapsed control keeps its 16-pixel height until it is expanded again.
         If CStr(btnExpand.Tag) = "-" Then MyBase.Height = mExpandedHeight
         pnlPanelContent.Height = mExpandedHeight
         ' The clipper starts 16 pixels down and leaves a 2-pixel margin.
-        pnlLeftClipper.Height = mExpandedHeight - 16 - 2
+        pnlLeftClipper.Height = mExpandedHeight - 16 - cExtraSpaceAfterGroup
     End Sub
 
     Private Sub SetLabelFont()
