@@ -168,7 +168,7 @@ Public Class WADdlgExtendedHost
 	''' </summary>
 	Private Function AddColumn(ByVal nd As WADcParameterInstance, ByVal iCount As Integer, ByVal iSimul As Boolean, ByRef eAltText As String) As Integer
 		Dim wadctl As IWADParameterUC
-		Dim mY, mX, mW As Integer
+		Dim y, x, w As Integer
 
 		If nd Is Nothing Then Return 0
 
@@ -179,11 +179,11 @@ Public Class WADdlgExtendedHost
 			Return 1
 
 		Else
-			mY = mYP
-			mW = mColWidth
-			mX = mXP + mColWidth * iCount
+			y = mYP
+			w = mColWidth
+			x = mXP + mColWidth * iCount
 
-			wadctl = WADctlPropertiesTable.AddControl(Me, mX, mY, mW, mFirstColWidthRec, nd, 0, True, True, False)
+			wadctl = WADctlPropertiesTable.AddControl(Me, x, y, w, mFirstColWidthRec, nd, 0, True, True, False)
 			AddHandler wadctl.PriorUpdate, AddressOf Me.EchoPriorUpdate
 			AddHandler wadctl.PostUpdate, AddressOf Me.EchoPostUpdate
 			AddHandler wadctl.DisplayParameterExplanation, AddressOf Me.EchoDisplayParameterExplanation
@@ -191,7 +191,7 @@ Public Class WADdlgExtendedHost
 			' Size changes of a child are passed upward so the panel can lay out again.
 			AddHandler wadctl.UCSizeChanged, AddressOf Me.Handle_UCSizeChanged
 
-			mYPMax = Math.Max(mYPMax, mY)
+			mYPMax = Math.Max(mYPMax, y)
 			Return 1
 		End If
 
