@@ -169,7 +169,7 @@ Public Class CollectionTests
     <Fact>
     Public Sub HugeCollectionShowsItsNoticeAndReadOnlyDisablesTheButtons()
         Dim lForm As Form = Nothing
-        Dim lDefinitions As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml")
+        Dim lDefinitions As String = Path.Combine(TestFolder, "ItemTypeDefinitions.xml")
         Dim lCopy As String = Path.GetTempFileName()
         Try
             Dim lBox As ctlOrderedCollectionBox = ShowBox(Param(LoadSample(), "KEYWORDS"), lForm)

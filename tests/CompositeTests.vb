@@ -7,8 +7,8 @@ Imports System.IO
 Public Class CompositeTests
 
     Public Sub New()
-        ' The runner shadow-copies the stand-ins away from the definitions file beside them.
-        WADcMDParam.LoadDefinitions(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml"))
+        ' Another test may have left other definitions loaded.
+        WADcMDParam.LoadDefinitions(Path.Combine(TestFolder, "ItemTypeDefinitions.xml"))
     End Sub
 
     ''' <summary>The parameters behind the text boxes below the control, left to right on screen.</summary>

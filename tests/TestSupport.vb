@@ -6,8 +6,11 @@ Imports System.Reflection
 ''' a form, types, clicks and presses keys through the controls' own message handling.
 ''' </summary>
 Public Module TestSupport
+    ''' <summary>The test assembly's folder, which holds its data files (the runner's folder is the base directory).</summary>
+    Public ReadOnly TestFolder As String = Path.GetDirectoryName(GetType(TestSupport).Assembly.Location)
+
     Public Function LoadSample() As WADcParameterSet
-        Return New WADcParameterSet(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleParameterSet.xml"))
+        Return New WADcParameterSet(Path.Combine(TestFolder, "SampleParameterSet.xml"))
     End Function
 
     ''' <summary>The parameter at a path of names below the root, such as "MARGINS/TOP".</summary>

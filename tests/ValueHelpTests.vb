@@ -8,9 +8,9 @@ Imports com.sap.bi.et.wad.wadconst
 Public Class ValueHelpTests
 
 #Region "Helpers"
-    ''' <summary>Reads the item-type definitions beside the tests (the default path is lost to shadow copies).</summary>
+    ''' <summary>Reads the item-type definitions beside the tests, or the given file.</summary>
     Private Shared Sub UseDefinitions(Optional ByVal iFile As String = Nothing)
-        WADcMDParam.LoadDefinitions(If(iFile, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ItemTypeDefinitions.xml")))
+        WADcMDParam.LoadDefinitions(If(iFile, Path.Combine(TestFolder, "ItemTypeDefinitions.xml")))
     End Sub
 
     ''' <summary>The editor line of a parameter below iRoot.</summary>
